@@ -1,0 +1,223 @@
+Public Class frmInstalling
+
+
+    Private objInstall As New Common.FixProcess()
+
+    Protected Overrides ReadOnly Property CreateParams() As System.Windows.Forms.CreateParams
+        Get
+
+            Dim cp As CreateParams = MyBase.CreateParams
+            cp.ClassStyle = 520
+
+            Return cp
+
+        End Get
+    End Property
+
+    Private Sub tmrStartIns_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrStartIns.Tick
+        Me.Refresh()
+        ' The 1500 ms delay lets the form paint before the install blocks the UI thread, and
+        ' InstallProcessing disables this timer first, so the tick runs only once.
+        Call InstallProcessing()
+    End Sub
+
+    Public Sub InstallProcessing()
+
+        Dim ssw As System.IO.StreamWriter
+        Dim ssr As System.IO.StreamReader
+
+        Dim KK As Integer
+
+        Dim otherData() As String = Nothing
+        Dim allData As String = ""
+
+        Dim trctraspta As ISecTrace.TraceOperator
+        trctraspta = New ISecTrace.TraceOperator
+        trctraspta.AddMethodName("frmInstalling - InstallProcessing()")
+        trctraspta.InException = False
+        trctraspta.AddVariable("strPath", Common.SubMain.strPath)
+        trctraspta.ExportMethodInfo()
+
+        Dim objInstaller As Common.Installer
+
+        '//Disable timer.
+        tmrStartIns.Enabled = False
+
+        '//Init installer object.
+        objInstaller = New Common.Installer(Common.SubMain.mstrSource, Common.SubMain.strPath)
+
+        '//Set the process bar value to 3.
+        prgInstalling.Value = 3
+        ' The work runs on the UI thread, so Refresh is the only way the progress bar repaints
+        ' between steps.
+        Me.Refresh()
+        Me.Cursor = Cursors.WaitCursor
+
+        Try '//Trap all exceptions during the install process.
+
+            '//Stop IIS before installing.
+            If objInstall.StopIIS() Then
+                prgInstalling.Value = 7
+                Me.Refresh()
+                Me.Cursor = Cursors.WaitCursor
+
+                '//Read old value from config file.
+                Try
+                    ' The old lines are kept in otherData because the file is deleted and rebuilt
+                    ' from them further down.
+                    ssr = System.IO.File.OpenText(Common.SubMain.strPath + "\" + Common.SubMain.mstrConfigFileName)
+                    allData = ssr.ReadToEnd()
+                    ssr.Close()
+                    otherData = Split(allData, vbCrLf)
+                Catch errOldValue As Exception
+                    ' Ticks of tmrRefreshForm can fire during the modal message box and call
+                    ' Activate, so the timer is off while the box is open.
+                    tmrRefreshForm.Enabled = False
+                    MessageBox.Show("設定ファイルのアクセスに失敗しました。", "ISec サーバー セットアップ・ウィザード", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    tmrRefreshForm.Enabled = True
+                    ' frmInstalling_Load reads these shared values, so the next form opens where
+                    ' this one stands.
+                    Common.SubMain.mintXLocation = Me.Location.X
+                    Common.SubMain.mintYLocation = Me.Location.Y
+                    Common.SubMain.mstrFlagFrm = "InstallFail"
+                    Me.Close()
+                    Exit Sub
+                End Try
+                Me.prgInstalling.Value = 15
+                Me.lblM2.Text = "インストール中です..."
+                Me.Refresh()
+                Me.Cursor = Cursors.WaitCursor
+
+                Try
+                    '//Call install file.
+                    objInstall.CopySourceFiles(objInstaller, Common.SubMain.strEx)
+                    '//Copy FixPack folder to ISec server path.
+                    objInstall.CopyFixPackFiles(objInstaller, objInstaller.SourcePath.Substring(0, objInstaller.SourcePath.LastIndexOf("\")), objInstaller.DestinationPath)
+                    Me.prgInstalling.Value = 25
+                    Me.Refresh()
+                    Me.Cursor = Cursors.WaitCursor
+
+                    '//Check if install file is success or not.
+                    If Not objInstaller.SuccessInstall Then
+                        tmrRefreshForm.Enabled = False
+                        MessageBox.Show("ファイルをコピーできません。", "ISec サーバー セットアップ・ウィザード", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        tmrRefreshForm.Enabled = True
+                        Common.SubMain.mstrFlagFrm = "InstallFail"
+                        Me.Close()
+                        Exit Sub
+                    End If
+
+                Catch ex As Exception
+                End Try
+
+                Me.prgInstalling.Value = 40
+                Me.Refresh()
+                Me.Cursor = Cursors.WaitCursor
+
+                '//Delete config file.
+                If System.IO.File.Exists(Common.SubMain.strPath + "\" + Common.SubMain.mstrConfigFileName) Then
+                    ' The writer below opens in append mode, so the old file must be gone first or
+                    ' the lines would be added after its old content.
+                    System.IO.File.Delete(Common.SubMain.strPath + "\" + Common.SubMain.mstrConfigFileName)
+                End If
+                Me.prgInstalling.Value = 50
+                Me.Refresh()
+                Me.Cursor = Cursors.WaitCursor
+
+                '//Update config file.
+                Try
+                    ' Encoding.UTF8 writes a byte order mark at the start of the new file.
+                    ssw = New System.IO.StreamWriter(Common.SubMain.strPath + "\" + Common.SubMain.mstrConfigFileName, True, System.Text.Encoding.UTF8)
+                    Me.prgInstalling.Value = 55
+                    Me.Refresh()
+                    Me.Cursor = Cursors.WaitCursor
+                    '//Write the old data back, replacing the Version value.
+                    For KK = 0 To (otherData.Length - 1)
+                        ' Any trimmed line holding both "Version" and "=" is replaced whole, e.g.
+                        ' "  Version = 1.0" becomes "Version=" plus UpdateVerValue; other lines
+                        ' are written back unchanged.
+                        If InStr(otherData(KK).ToString.Trim, "Version") > 0 And InStr(otherData(KK).ToString.Trim, "=") > 0 Then
+                            otherData(KK) = "Version=" + Common.SubMain.UpdateVerValue
+                        End If
+                        ssw.WriteLine(otherData(KK))
+                    Next
+                    ssw.Close()
+                    Me.prgInstalling.Value = 70
+                    Me.Refresh()
+                    Me.Cursor = Cursors.WaitCursor
+                Catch errWriteConfig As Exception
+                    tmrRefreshForm.Enabled = False
+                    MessageBox.Show("設定ファイルのアクセスに失敗しました。", "ISec サーバー セットアップ・ウィザード", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    tmrRefreshForm.Enabled = True
+                    Common.SubMain.mintXLocation = Me.Location.X
+                    Common.SubMain.mintYLocation = Me.Location.Y
+                    Common.SubMain.mstrFlagFrm = "InstallFail"
+                    Me.Close()
+                    Exit Sub
+                End Try
+                Me.prgInstalling.Value = 85
+                Me.Refresh()
+                Me.Cursor = Cursors.WaitCursor
+
+                '//Start IIS after installing.
+                If objInstall.StartIIS() Then
+                    Me.prgInstalling.Value = 100
+                    Me.Refresh()
+                    Me.Cursor = Cursors.WaitCursor
+
+                    '//Go on to frmFinish.
+                    Common.SubMain.mintXLocation = Me.Location.X
+                    Common.SubMain.mintYLocation = Me.Location.Y
+                    Common.SubMain.mstrFlagFrm = "Finish"
+                    Me.Close()
+                End If
+            End If
+            ' The trace is exported a second time when the steps end without an exception.
+            trctraspta.ExportMethodInfo()
+        Catch Errx As Exception
+            Common.SubMain.mintXLocation = Me.Location.X
+            Common.SubMain.mintYLocation = Me.Location.Y
+            ' Any exception not caught by an inner block moves on to the "Installed" screen, not
+            ' "InstallFail".
+            Common.SubMain.mstrFlagFrm = "Installed"
+            Me.Close()
+
+            '//Write trace.
+            trctraspta.InException = True
+            trctraspta.AddVariable("Error Message", Errx.Message)
+            trctraspta.ExportMethodInfo()
+
+            ' CStr of the enum stores its numeric value as text, "1" for Error.
+            ISecEvent.EventLogInfo.Code = CStr(EventLogEntryType.Error)
+            ISecEvent.EventLogInfo.FunctionName = "InstallProcessing()"
+            ISecEvent.EventLogInfo.ID = 6001
+            ISecEvent.EventLogInfo.Info = "Something is wrong" + Errx.Message
+            ISecEvent.EventLogInfo.Message = "ISec サーバーのインストールに失敗しました。"
+            Dim writelog As New ISecEvent.EventLogOperator
+            writelog.WriteInformation()
+        End Try
+
+    End Sub
+
+    Private Sub tmrRefreshForm_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrRefreshForm.Tick
+        ' Brings the wizard to the front and reasserts the wait cursor every 3000 ms whenever the
+        ' message loop is free.
+        Me.Activate()
+        Me.Refresh()
+        Me.Cursor = Cursors.WaitCursor
+    End Sub
+
+    Private Sub frmInstalling_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+        Me.Refresh()
+    End Sub
+
+    Private Sub frmInstalling_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+        Me.lblM1.Text = "ISec サーバー " & Common.SubMain.strName & " をインストールしています。"
+        '//Set the form title.
+        Me.Text = "ISec サーバー " & Common.SubMain.strName & " セットアップ・ウィザード"
+        '//Set the form position to the saved location.
+        Me.Location = New Point(Common.SubMain.mintXLocation, Common.SubMain.mintYLocation)
+
+    End Sub
+End Class
