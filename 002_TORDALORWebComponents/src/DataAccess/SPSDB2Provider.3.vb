@@ -121,7 +121,7 @@ Namespace DataAccess
                     If Not (arrEventID Is Nothing) Then
                         If arrEventID.Length > 0 Then
                             For iCount = 0 To (arrEventID.Length - 1)
-                                strSQL &= "OR JobInfo.EventID = " & arrEventID(iCount)
+                                strSQL &= " OR JobInfo.EventID = " & arrEventID(iCount)
                             Next
                         End If
                     End If
@@ -324,7 +324,7 @@ Namespace DataAccess
                     If Not (arrEventID Is Nothing) Then
                         If arrEventID.Length > 0 Then
                             For iCount = 0 To (arrEventID.Length - 1)
-                                strSQL &= "OR JobInfo.EventID = " & arrEventID(iCount)
+                                strSQL &= " OR JobInfo.EventID = " & arrEventID(iCount)
                             Next
                         End If
                     End If
@@ -504,7 +504,7 @@ Namespace DataAccess
                     If Not (arrEventID Is Nothing) Then
                         If arrEventID.Length > 0 Then
                             For iCount = 0 To (arrEventID.Length - 1)
-                                strSQL &= "OR JobInfo.EventID = " & arrEventID(iCount)
+                                strSQL &= " OR JobInfo.EventID = " & arrEventID(iCount)
                             Next
                         End If
                     End If

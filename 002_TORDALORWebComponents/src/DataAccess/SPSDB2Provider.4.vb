@@ -96,7 +96,7 @@ Namespace DataAccess
                                 ' Event IDs are integers written straight into the text, so they
                                 ' add no placeholder and leave the parameter order unchanged.
                                 ' Nothing or an empty array adds no terms.
-                                strSQL &= "OR JobInfo.EventID = " & intEventIDsContainSearchWord(intIndex)
+                                strSQL &= " OR JobInfo.EventID = " & intEventIDsContainSearchWord(intIndex)
                             Next
                         End If
                     End If
@@ -289,7 +289,7 @@ Namespace DataAccess
                     If Not (intEventIDsContainSearchWord Is Nothing) Then
                         If intEventIDsContainSearchWord.Length > 0 Then
                             For intIndex = 0 To intEventIDsContainSearchWord.Length - 1
-                                strSQL &= "OR JobInfo.EventID = " & intEventIDsContainSearchWord(intIndex)
+                                strSQL &= " OR JobInfo.EventID = " & intEventIDsContainSearchWord(intIndex)
                             Next
                         End If
                     End If
@@ -462,7 +462,7 @@ Namespace DataAccess
                     If Not (intEventIDsContainSearchWord Is Nothing) Then
                         If intEventIDsContainSearchWord.Length > 0 Then
                             For intIndex = 0 To intEventIDsContainSearchWord.Length - 1
-                                strSQL &= "OR JobInfo.EventID = " & intEventIDsContainSearchWord(intIndex)
+                                strSQL &= " OR JobInfo.EventID = " & intEventIDsContainSearchWord(intIndex)
                             Next
                         End If
                     End If

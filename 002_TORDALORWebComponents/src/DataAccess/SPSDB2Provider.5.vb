@@ -106,7 +106,7 @@ Namespace DataAccess
                     If Not intEventIDSearched Is Nothing Then
                         If intEventIDSearched.Length > 0 Then
                             For intCounter As Integer = 0 To intEventIDSearched.Length - 1
-                                strSQL &= "OR JobInfo.EventID = " & intEventIDSearched(intCounter)
+                                strSQL &= " OR JobInfo.EventID = " & intEventIDSearched(intCounter)
                             Next
                         End If
                     End If
@@ -265,7 +265,7 @@ Namespace DataAccess
                     If Not intEventIDSearched Is Nothing Then
                         If intEventIDSearched.Length > 0 Then
                             For intCounter As Integer = 0 To intEventIDSearched.Length - 1
-                                strSQL &= "OR JobInfo.EventID = " & intEventIDSearched(intCounter)
+                                strSQL &= " OR JobInfo.EventID = " & intEventIDSearched(intCounter)
                             Next
                         End If
                     End If
@@ -437,7 +437,7 @@ Namespace DataAccess
                     If Not intEventIDSearched Is Nothing Then
                         If intEventIDSearched.Length > 0 Then
                             For intCounter As Integer = 0 To intEventIDSearched.Length - 1
-                                strSQL &= "OR JobInfo.EventID = " & intEventIDSearched(intCounter)
+                                strSQL &= " OR JobInfo.EventID = " & intEventIDSearched(intCounter)
                             Next
                         End If
                     End If

@@ -120,7 +120,7 @@ Namespace DataAccess
                             ' Event IDs found through the search words are written in as numbers,
                             ' not placeholders. They add no "?" and do not change the padding
                             ' below.
-                            strSQL = strSQL & "OR JobInfo.EventID = " & sarrEventID(x)
+                            strSQL = strSQL & " OR JobInfo.EventID = " & sarrEventID(x)
                         Next
                     End If
                     strSQL = strSQL & " OR JobInfo.UserSerialNo like ?"
@@ -327,7 +327,7 @@ Namespace DataAccess
                     strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(4)) like ?"
                     If Not sarrEventID Is Nothing AndAlso sarrEventID.Length > 0 Then
                         For x = 0 To sarrEventID.Length - 1 Step 1
-                            strSQL = strSQL & "OR JobInfo.EventID = " & sarrEventID(x)
+                            strSQL = strSQL & " OR JobInfo.EventID = " & sarrEventID(x)
                         Next
                     End If
                     strSQL = strSQL & " OR JobInfo.UserSerialNo like ?"
@@ -550,7 +550,7 @@ Namespace DataAccess
                     strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(4)) like ?"
                     If Not sarrEventID Is Nothing AndAlso sarrEventID.Length > 0 Then
                         For x = 0 To sarrEventID.Length - 1 Step 1
-                            strSQL = strSQL & "OR JobInfo.EventID = " & sarrEventID(x)
+                            strSQL = strSQL & " OR JobInfo.EventID = " & sarrEventID(x)
                         Next
                     End If
                     strSQL = strSQL & " OR JobInfo.UserSerialNo like ?"

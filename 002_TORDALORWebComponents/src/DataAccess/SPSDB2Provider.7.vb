@@ -146,7 +146,7 @@ Namespace DataAccess
                     If Not (objSerialNoArray Is Nothing) Then
                         If (objSerialNoArray.Length > 0) Then
                             For i = 0 To objSerialNoArray.Length - 1
-                                strSQL = strSQL & "OR JobInfo.EventID = " & objSerialNoArray(i)
+                                strSQL = strSQL & " OR JobInfo.EventID = " & objSerialNoArray(i)
                             Next
                         End If
                     End If
@@ -331,7 +331,7 @@ Namespace DataAccess
                     If Not (objSerialNoArray Is Nothing) Then
                         If (objSerialNoArray.Length > 0) Then
                             For i = 0 To objSerialNoArray.Length - 1
-                                strSQL = strSQL & "OR JobInfo.EventID = " & objSerialNoArray(i)
+                                strSQL = strSQL & " OR JobInfo.EventID = " & objSerialNoArray(i)
                             Next
                         End If
                     End If
@@ -534,7 +534,7 @@ Namespace DataAccess
                     If Not (objSerialNoArray Is Nothing) Then
                         If (objSerialNoArray.Length > 0) Then
                             For i = 0 To objSerialNoArray.Length - 1
-                                strSQL = strSQL & "OR JobInfo.EventID = " & objSerialNoArray(i)
+                                strSQL = strSQL & " OR JobInfo.EventID = " & objSerialNoArray(i)
                             Next
                         End If
                     End If

@@ -438,9 +438,9 @@ Namespace DataAccess
                 ' Nothing.
                 If dstSysSetting.Tables("EventMessage").Rows.Count > 0 Then
                     Dim i As Integer
-                    ' A Visual Basic array bound is the highest index, not the length. With 3 rows
-                    ' the array holds indices 0 to 3, so it has 4 slots, and slot 3 stays 0.
-                    Dim arrEventID(dstSysSetting.Tables("EventMessage").Rows.Count) As Integer
+                    ' A Visual Basic array bound is the highest index, not the length, so the bound
+                    ' is Rows.Count - 1: with 3 rows the array holds indices 0 to 2.
+                    Dim arrEventID(dstSysSetting.Tables("EventMessage").Rows.Count - 1) As Integer
 
                     For i = 0 To dstSysSetting.Tables("EventMessage").Rows.Count - 1
                         arrEventID(i) = CType(dstSysSetting.Tables("EventMessage").Rows(i).Item("EventID"), Integer)

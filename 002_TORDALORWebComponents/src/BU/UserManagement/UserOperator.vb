@@ -254,10 +254,8 @@ Namespace BU.UserManagement
             Dim SPSDB As New TORDALOR.Web.Components.DataAccess.SPSDB2Provider
             Dim objCommon As New TORDALOR.Web.Components.BU.Common.Common
             Try
-                ' The length cap runs before quotes are doubled, so it counts each quote once.
-                ' Doubling then lengthens the value: a'b becomes a''b.
+                ' The provider binds the password as a parameter, so quotes are stored as typed.
                 strNewPassword = objCommon.CutStringLimitBytes(strNewPassword, 256)
-                strNewPassword = strNewPassword.Replace("'", "''")
                 If SPSDB.UpdateUserPassword(strSerialNo, strOldPassword, strNewPassword, strCurSessionID) Then
                     Return True
                 Else
