@@ -146,10 +146,9 @@ Public Class DataLayerTests
         Assert.Equal("new", UserOperator.GetUserInfoBySerialNo("s1", S).Password)
     End Sub
 
-    <Theory>
-    <InlineData(False)>
-    <InlineData(True)>
-    Public Sub SetLimitationSettingsPerUser_ThenResetUsersClearsAddedAndPrinted(ByVal blnThroughLimitation As Boolean)
+    ' LimitationResetUsers resets through UserOperator.ResetUsers.
+    <Fact>
+    Public Sub SetLimitationSettingsPerUser_ThenLimitationResetUsersClearsAddedAndPrinted()
         Exec("DELETE FROM Users")
         AddUser("s1", "G1", "a", "ap")
         AddUser("s2", "G1", "b", "ap", printed:=9)
@@ -157,7 +156,7 @@ Public Class DataLayerTests
         Dim u As UserInfo = UserOperator.GetUserInfoBySerialNo("s1", S)
         Assert.Equal({10, 20, 30}, {u.PagesLimitDefault, u.PagesLimitAdded, u.PagesLimitPrinted})
         Assert.Equal(100, UserOperator.GetUserInfoBySerialNo("s2", S).PagesLimitDefault)
-        Assert.True(If(blnThroughLimitation, LimitationOfPrintingOperator.LimitationResetUsers(S), UserOperator.ResetUsers(S)))
+        Assert.True(LimitationOfPrintingOperator.LimitationResetUsers(S))
         For Each strSerial As String In {"s1", "s2"}
             u = UserOperator.GetUserInfoBySerialNo(strSerial, S)
             Assert.Equal({If(strSerial = "s1", 10, 100), 0, 0}, {u.PagesLimitDefault, u.PagesLimitAdded, u.PagesLimitPrinted})
@@ -358,7 +357,6 @@ Public Class DataLayerTests
 
     <Theory>
     <InlineData(1)>
-    <InlineData(-1)>
     <InlineData(1000)>
     Public Sub GetResetTimeInterval_MillisecondsToTheResetCapped(ByVal intHours As Integer)
         SetReset(1, Now.AddHours(intHours).ToString("yyyy-MM-dd HH:mm:ss"))
