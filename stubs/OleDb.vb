@@ -1,4 +1,4 @@
-' Stand-in for System.Data.OleDb (IBM's DB2 OLE DB provider), which this Mono does not implement.
+' Stand-in for System.Data.OleDb (the DB2 OLE DB provider), which this Mono does not implement.
 ' Compiled into the web components only off Windows (see TORDALORWebComponents.vbproj); VB then
 ' binds every OleDb line of DataAccess/SPSDB2Provider*.vb to these classes, which hand each command
 ' to the DB2 stand-in, MariaDB (stubs/start-db2.sh), through MySqlConnector. Only the members the
