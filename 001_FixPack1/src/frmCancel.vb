@@ -10,12 +10,12 @@ Public Class frmCancel
 
 #Region " event for Resume Button "
     Private Sub cmdResume_GotFocus(ByVal sender As Object, _
-    ByVal e As System.EventArgs)
+    ByVal e As System.EventArgs) Handles cmdResume.GotFocus
         Me.AcceptButton = cmdResume
     End Sub
 
     Private Sub cmdExit_GotFocus(ByVal sender As Object, _
-        ByVal e As System.EventArgs)
+        ByVal e As System.EventArgs) Handles cmdExit.GotFocus
 
         Me.AcceptButton = cmdExit
     End Sub
@@ -57,12 +57,12 @@ Public Class frmCancel
         Me.Close()
     End Sub
 
-    Private Sub cmdResume_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub cmdResume_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cmdResume.KeyPress
         Call ShortcutKey(e)
     End Sub
 
 
-    Private Sub cmdExit_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub cmdExit_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cmdExit.KeyPress
         Call ShortcutKey(e)
     End Sub
 #End Region

@@ -38,7 +38,7 @@ Public Class frmFinish
         intKey = UCase(e.KeyChar)
         If intKey = "F" Then '完了
             Me.Close()
-        ElseIf intKey = ChrW(vbKeyEscape) Then '中止
+        ElseIf intKey = ChrW(Keys.Escape) Then '中止
             Me.Close()
         End If
     End Sub

@@ -14,7 +14,7 @@ Public Class frmInstallFail
         intKey = UCase(e.KeyChar)
         If intKey = "F" Then '完了
             Me.Close()
-        ElseIf intKey = ChrW(vbKeyEscape) Then '中止
+        ElseIf intKey = ChrW(Keys.Escape) Then '中止
             Me.Close()
         End If
     End Sub

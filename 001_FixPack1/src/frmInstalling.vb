@@ -91,8 +91,8 @@ Public Class frmInstalling
                 Try
                     '//Call install file.
                     objInstall.CopySourceFiles(objInstaller, Common.SubMain.strEx)
-                    '//Copy FixPack folder to ISec server path.
-                    objInstall.CopyFixPackFiles(objInstaller, objInstaller.SourcePath.Substring(0, objInstaller.SourcePath.LastIndexOf("\")), objInstaller.DestinationPath)
+                    '//Copy FixPack folder (the one holding the isec folder) to ISec server path.
+                    objInstall.CopyFixPackFiles(objInstaller, System.IO.Path.GetDirectoryName(objInstaller.SourcePath), objInstaller.DestinationPath)
                     Me.prgInstalling.Value = 25
                     Me.Refresh()
                     Me.Cursor = Cursors.WaitCursor

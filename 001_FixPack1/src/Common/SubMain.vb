@@ -143,10 +143,10 @@ Module SubMain
 
                 For index = 0 To listFolder.Length - 1
 
-                    ' The name is lower-cased so "ISec" and "ISEC" both match. As a result,
-                    ' mstrSource always holds the lower-cased path.
-                    Name = (listFolder(index)).Trim.ToLower
-                    temp = Name.Substring(Name.LastIndexOf("\") + 1)
+                    ' Only the folder's own name is lower-cased, so "ISec" and "ISEC" both match
+                    ' and mstrSource keeps the folder's path as it is, whichever separator it uses.
+                    Name = (listFolder(index)).Trim
+                    temp = Path.GetFileName(Name).ToLower
 
                     If temp = "isec" Then
 
