@@ -1,0 +1,98 @@
+Imports Microsoft.Win32
+Imports FixPack1.Common
+
+''' <summary>
+''' The wizard's steps as SubMain joins them, each run on the sandbox. The forms are made but not
+''' shown, except where CheckSource starts the wizard loop.
+''' </summary>
+<Collection("Wizard")>
+Public Class WizardTests
+    Private ReadOnly objBox As Sandbox
+
+    Public Sub New(ByVal box As Sandbox)
+        objBox = box
+        box.Seed("1.1.0.0")
+        SubMain.mstrSource = Path.Combine(box.PackagePath, "isec")
+        SubMain.mstrFlagFrm = ""
+        SubMain.mblnClosing = False
+    End Sub
+
+    ''' <summary>
+    ''' CheckSource looks beside the program, which here is the test's output folder. The wizard
+    ''' loop it starts is ended by a timer that moves Welcome on to the "already installed" step
+    ''' and closes that one too.
+    ''' </summary>
+    <Fact>
+    Public Sub CheckSourceFindsTheIsecFolderAndStartsTheWizard()
+        Dim strIsec As String = Path.Combine(New FixProcess().GetCurrentDirectory(), "ISec")
+        Directory.CreateDirectory(strIsec)
+        Dim lstShown As New List(Of String)
+        Dim objTimer As New Timer With {.Interval = 200}
+        AddHandler objTimer.Tick, Sub()
+                                      For Each objForm As Form In Application.OpenForms.Cast(Of Form).ToList
+                                          lstShown.Add(objForm.Name)
+                                          SubMain.mstrFlagFrm = "ErrorFixPack1_4"
+                                          objForm.Close()
+                                      Next
+                                  End Sub
+        objTimer.Start()
+        Try
+            SubMain.CheckSource()
+        Finally
+            objTimer.Dispose()
+            Directory.Delete(strIsec)
+        End Try
+        Assert.Equal(New DirectoryInfo(strIsec).FullName, SubMain.mstrSource)
+        Assert.Equal({"frmWelcome", "frmErrorFixPack1_4"}, lstShown)
+    End Sub
+
+    <Fact>
+    Public Sub NextProcessShowsTheSeededSettingsForReview()
+        Dim objForm As New frmWelcome
+        objForm.NextProcess()
+        Assert.Equal("Review", SubMain.mstrFlagFrm)
+        Assert.Equal(objBox.ServerPath, SubMain.strPath)
+        Assert.Equal(50000, SubMain.intPort)
+        Assert.Equal("db2admin", SubMain.strUserName)
+        Assert.Equal("********", SubMain.strPassword)
+    End Sub
+
+    <Theory>
+    <InlineData("1.1.2.0", "ErrorFixPack1_4")>
+    <InlineData(Nothing, "ErrorFixPack1_3")>
+    Public Sub NextProcessStopsWhenFixPackOrBaseProductIsAbsent(ByVal strVersion As String, ByVal strFlag As String)
+        If strVersion Is Nothing Then
+            Registry.LocalMachine.DeleteSubKeyTree(SubMain.mstrInstallKey)
+        Else
+            objBox.Seed(strVersion)
+        End If
+        Dim objForm As New frmWelcome
+        objForm.NextProcess()
+        Assert.Equal(strFlag, SubMain.mstrFlagFrm)
+    End Sub
+
+    <Fact>
+    Public Sub NextProcessWritesTheTraceFileTheConfigNames()
+        Dim strTrace As String = Path.Combine(objBox.ServerPath, "DALNORA.LOG")
+        File.Delete(strTrace)
+        Dim objForm As New frmWelcome
+        objForm.NextProcess()
+        Dim strText As String = File.ReadAllText(strTrace)
+        Assert.Contains("Begin Log", strText)
+        Assert.Contains("Trace Level : 2", strText)
+        Assert.Contains("Method Name: frmWelcome - NextProcess()", strText)
+        Assert.Contains(objBox.ServerPath, strText)
+    End Sub
+
+    <Fact>
+    Public Sub InstallProcessingCopiesRewritesVersionAndRestartsIIS()
+        SubMain.strPath = objBox.ServerPath
+        Dim objForm As New frmInstalling
+        objForm.InstallProcessing()
+        Assert.Equal("Finish", SubMain.mstrFlagFrm)
+        Assert.Equal("payload", File.ReadAllText(Path.Combine(objBox.ServerPath, "bin", "ISecServer.dll")))
+        Assert.True(File.Exists(Path.Combine(objBox.ServerPath, SubMain.strLicenseFileName)))
+        Assert.Equal({"[ISecServer]", "Version=1.1.2.0", "  DatabaseName = ISECDB"}, File.ReadAllLines(Path.Combine(objBox.ServerPath, SubMain.mstrConfigFileName)))
+        Assert.Equal({"stopped", "running"}, File.ReadAllLines(objBox.IisState))
+    End Sub
+End Class
