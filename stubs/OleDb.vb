@@ -105,6 +105,9 @@ Namespace Global.System.Data.OleDb
             "^\s*DELETE\s+FROM\s+\(\s*SELECT\s+\*\s+FROM\s+(\w+)\s+WHERE\s+(.*?)\s+FETCH\s+FIRST\s+(\d+)\s+ROWS\s+ONLY\s*\)\s*$",
             RegexOptions.IgnoreCase Or RegexOptions.Singleline)
 
+        ' Each "?" marker or quoted literal, with group 1 set where it is a LIKE pattern.
+        Private Shared ReadOnly rxToken As New Regex("(\bLIKE\s*)?('(?:[^']|'')*'|\?)", RegexOptions.IgnoreCase)
+
         Public Sub New()
         End Sub
 
@@ -120,10 +123,22 @@ Namespace Global.System.Data.OleDb
             If Connection Is Nothing Then
                 Throw New InvalidOperationException("The command has no connection.")
             End If
-            Dim cmd As New MySqlCommand(rxDeleteFetchFirst.Replace(CommandText, "DELETE FROM $1 WHERE $2 LIMIT $3"), Connection.Inner)
+            ' DB2's LIKE has no escape character; MariaDB's is "\", so each "\" of a LIKE pattern, in
+            ' the SQL or in a "?" value, is doubled to match itself.
+            Dim lstLike As New List(Of Boolean)
+            Dim strSQL As String = rxToken.Replace(CommandText, Function(m As Match)
+                                                                   If m.Groups(2).Value = "?" Then lstLike.Add(m.Groups(1).Success)
+                                                                   If m.Groups(1).Success Then Return m.Value.Replace("\", "\\")
+                                                                   Return m.Value
+                                                               End Function)
+            Dim cmd As New MySqlCommand(rxDeleteFetchFirst.Replace(strSQL, "DELETE FROM $1 WHERE $2 LIMIT $3"), Connection.Inner)
             cmd.CommandTimeout = CommandTimeout
             If Transaction IsNot Nothing Then cmd.Transaction = Transaction.Inner
-            For Each objValue As Object In Parameters.Values
+            For intIndex As Integer = 0 To Parameters.Values.Count - 1
+                Dim objValue As Object = Parameters.Values(intIndex)
+                If intIndex < lstLike.Count AndAlso lstLike(intIndex) AndAlso TypeOf objValue Is String Then
+                    objValue = CStr(objValue).Replace("\", "\\")
+                End If
                 cmd.Parameters.Add(New MySqlParameter() With {.Value = objValue})
             Next
             Return cmd

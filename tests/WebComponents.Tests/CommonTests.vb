@@ -13,6 +13,7 @@ Public Class CommonTests
     <Theory>
     <InlineData("abcdefghijklmno", 5, "abcdefghijklmno")>
     <InlineData("aaaaaaaa.bbbbbbbbbbbbbbbbbbbbbbb", 10, "aaaaaaaa." & vbCrLf & "bbbbbbbbbb" & vbCrLf & "bbbbbbbbbbbbb")>
+    <InlineData("aaaaaaaa~bbbbbbbbbbbbbbbbbbbbbbb", 10, "aaaaaaaa~" & vbCrLf & "bbbbbbbbbb" & vbCrLf & "bbbbbbbbbbbbb")>
     <InlineData("aaaaaaa aaaaaaaaaaaaaaaaaaa", 10, "aaaaaaa aaaaaaaaaaaaaaaaaaa")>
     <InlineData("あああああああああああああああああああああああああ", 10, "あああああああああああああああああああああああああ")>
     Public Sub BreakStr_BreaksAfterADelimiterOrAtTheLength(ByVal strInput As String, ByVal intLen As Integer, ByVal strExpected As String)

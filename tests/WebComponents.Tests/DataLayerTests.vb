@@ -279,6 +279,16 @@ Public Class DataLayerTests
         Assert.Equal({strDocs, strFirst, strDocs, strDocs}, lst.Select(Function(ds) Col(ds, "DocumentName")).ToArray())
         Assert.Equal(If(strDocs = "", 0, strDocs.Split(","c).Length), lngCount)
     End Sub
+
+    ' DB2's LIKE takes "\" as a plain character.
+    <Fact>
+    Public Sub JobListings_SearchWordWithABackslash_FindsItsJob()
+        AddUsersAndJobs()
+        Assert.True(JobOperator.InsertJobInfo(NewJob("s2", "hanako", "2024/02/16 09:00:00", 2, "C:\docs\a.txt", "boss", 1), S))
+        Dim ev() As Integer = {0, 0, 0}
+        Assert.Equal("C:\docs\a.txt", Col(db.GetJobInfoByAdmin_New("", "", "ALL", ev, "3"c, "D"c, "C:\docs", S, 100), "DocumentName"))
+        Assert.Equal(1L, db.CountJobInfoByAdmin("", "", "ALL", ev, "3"c, "D"c, "C:\docs", S))
+    End Sub
 #End Region
 
 #Region "Settings and printers"

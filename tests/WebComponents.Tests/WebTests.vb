@@ -159,7 +159,7 @@ Public Class WebTests
         Assert.Equal(3, lines.Length)
         Assert.StartsWith("操作,日付,時刻,", lines(0))
         Assert.Equal(",Held on the server,2024/04/01,09:05:07,web,PC01,127.0.0.1,pc01,00-00-00-00-00-01,2024-04-01 09:00:00,2024-04-01 09:06:00," &
-                     """Report, draft"",12,A4,A4,モノクロ,短辺とじ両面印刷,3,P1,LPT1,Word,Win,はい, ,はい,12,boss,d,1.0,2.0,一時保留しないで印刷",
+                     """Report, draft"",12,A4,A4,モノクロ,短辺とじ両面印刷,3,P1,LPT1,Word,Win,はい,いいえ,はい,12,boss,d,1.0,2.0,一時保留しないで印刷",
                      lines(1).Substring(lines(1).IndexOf(",")))
         Assert.Equal("", lines(2))
     End Sub

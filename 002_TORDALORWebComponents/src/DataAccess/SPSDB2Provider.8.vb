@@ -212,10 +212,10 @@ Namespace DataAccess
                                     Else
                                         strOneLine = strOneLine & " ,"
                                     End If
-                                ' Only a value of "1" produces a label; every other value exports
-                                ' as a single space.
+                                ' Blank unless column 1, the event ID, is "1"; then 1 and 0 map to the
+                                ' two labels and other values export as a single space.
                                 Case 22, 23, 24 'Header, Footer, WaterMark
-                                    If objOleDBDataReader(column_count).ToString.Trim <> "1" Then
+                                    If objOleDBDataReader(1).ToString.Trim <> "1" Then
                                         strOneLine = strOneLine & " ,"
                                     Else
                                         If objOleDBDataReader(column_count).ToString.Trim = "1" Then

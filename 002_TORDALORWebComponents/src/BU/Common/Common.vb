@@ -80,7 +80,7 @@ Public Class Common
                 For intLenDelIttemi = intBrkLen + 5 To intBrkLen - 5 Step -1
                     ' The scan goes from intBrkLen + 5 down to intBrkLen - 5, so the latest
                     ' delimiter in that window wins. The chunk ends just after that delimiter.
-                    If strDelimiter.IndexOf(strInput2(intLenDelIttemi)) > 0 Then
+                    If strDelimiter.IndexOf(strInput2(intLenDelIttemi)) >= 0 Then
                         strTemp &= Left(strInput2, intLenDelIttemi + 1) & vbCrLf
                         strInput2 = Right(strInput2, strInput2.Length - (intLenDelIttemi + 1))
                         blnFlag1 = True  '-- 区切り文字があった場合
