@@ -170,7 +170,17 @@ Public Class frmInstalling
                     Common.SubMain.mintYLocation = Me.Location.Y
                     Common.SubMain.mstrFlagFrm = "Finish"
                     Me.Close()
+                Else
+                    Common.SubMain.mintXLocation = Me.Location.X
+                    Common.SubMain.mintYLocation = Me.Location.Y
+                    Common.SubMain.mstrFlagFrm = "InstallFail"
+                    Me.Close()
                 End If
+            Else
+                Common.SubMain.mintXLocation = Me.Location.X
+                Common.SubMain.mintYLocation = Me.Location.Y
+                Common.SubMain.mstrFlagFrm = "InstallFail"
+                Me.Close()
             End If
             ' The trace is exported a second time when the steps end without an exception.
             trctraspta.ExportMethodInfo()

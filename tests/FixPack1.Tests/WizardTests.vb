@@ -95,4 +95,65 @@ Public Class WizardTests
         Assert.Equal({"[ISecServer]", "Version=1.1.2.0", "  DatabaseName = ISECDB"}, File.ReadAllLines(Path.Combine(objBox.ServerPath, SubMain.mstrConfigFileName)))
         Assert.Equal({"stopped", "running"}, File.ReadAllLines(objBox.IisState))
     End Sub
+
+    ''' <summary>
+    ''' An iisreset that fails for one argument comes first on PATH. A timer closes the error box
+    ''' StopIIS or StartIIS shows, and the step ends on the InstallFail screen.
+    ''' </summary>
+    <Theory>
+    <InlineData("/stop")>
+    <InlineData("/start")>
+    Public Sub InstallProcessingEndsOnInstallFailWhenIisresetFails(ByVal strFailing As String)
+        SubMain.strPath = objBox.ServerPath
+        Dim strBin As String = Path.Combine(objBox.Root, "failing")
+        Directory.CreateDirectory(strBin)
+        File.WriteAllText(Path.Combine(strBin, "iisreset"), "#!/bin/sh" & vbLf & "[ ""$1"" = """ & strFailing & """ ] && exit 1" & vbLf & "exit 0" & vbLf)
+        Process.Start("chmod", "+x """ & Path.Combine(strBin, "iisreset") & """").WaitForExit()
+        Dim strPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", strBin & Path.PathSeparator & strPath)
+        Dim lstShown As New List(Of String)
+        Dim objTimer As New Timer With {.Interval = 200}
+        AddHandler objTimer.Tick, Sub()
+                                      For Each objForm As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList
+                                          lstShown.Add(objForm.Text)
+                                          objForm.Close()
+                                      Next
+                                  End Sub
+        objTimer.Start()
+        Try
+            Dim objForm As New frmInstalling
+            objForm.InstallProcessing()
+        Finally
+            objTimer.Dispose()
+            Environment.SetEnvironmentVariable("PATH", strPath)
+        End Try
+        Assert.Equal({Messages.STR_ERROR_TITLE}, lstShown)
+        Assert.Equal("InstallFail", SubMain.mstrFlagFrm)
+    End Sub
+
+    ''' <summary>
+    ''' SubMain's Init reads the package's key; the writers that follow each make a new operator.
+    ''' </summary>
+    <Theory>
+    <InlineData("false", 0)>
+    <InlineData("true", 1)>
+    Public Sub EventLogEntriesFollowThePackageKey(ByVal strEnabled As String, ByVal intEntries As Integer)
+        Dim strLog As String = Path.Combine(objBox.Root, "eventlog-" & strEnabled)
+        Dim strConfig As String = Path.Combine(SubMain.mstrSource, SubMain.mstrConfigFileName)
+        Dim strSaved As String = File.ReadAllText(strConfig)
+        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & strLog)
+        Try
+            File.WriteAllText(strConfig, "ISecInstallerEventLogEnabled=" & strEnabled & vbCrLf & "ISecServerEventLogLevel=3" & vbCrLf)
+            Dim objEvent As New ISecEvent.EventLogOperator
+            objEvent.Init()
+            ISecEvent.EventLogInfo.ID = 6201
+            Dim objWriter As New ISecEvent.EventLogOperator
+            objWriter.WriteInformation()
+            Assert.Equal(intEntries, Directory.GetFiles(strLog, "*", SearchOption.AllDirectories).Length)
+        Finally
+            Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", Nothing)
+            File.WriteAllText(strConfig, strSaved)
+            ISecEvent.EventLogInfo.Enable = True
+        End Try
+    End Sub
 End Class

@@ -29,10 +29,6 @@ Public Class EventLogInfo
         strLogNameSrv = "Application"
         strSource = "ISec Server Installer"
         strLogName = "Application"
-
-        ' Every new instance resets Enable to True. Creating another EventLogOperator after Init
-        ' therefore undoes a "false" read from the configuration file.
-        EventLogInfo.Enable = True
     End Sub
 
     Public Property LogName() As String
