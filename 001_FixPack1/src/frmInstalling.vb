@@ -98,7 +98,7 @@ Public Class frmInstalling
                     Me.Cursor = Cursors.WaitCursor
 
                     '//Check if install file is success or not.
-                    If Not objInstaller.SuccessInstall Then
+                    If Not objInstaller.SuccessInstall Or Not objInstaller.SuccessCopyAndRename Then
                         tmrRefreshForm.Enabled = False
                         MessageBox.Show("ファイルをコピーできません。", "ISec サーバー セットアップ・ウィザード", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         tmrRefreshForm.Enabled = True
@@ -108,17 +108,23 @@ Public Class frmInstalling
                     End If
 
                 Catch ex As Exception
+                    tmrRefreshForm.Enabled = False
+                    MessageBox.Show("ファイルをコピーできません。", "ISec サーバー セットアップ・ウィザード", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    tmrRefreshForm.Enabled = True
+                    Common.SubMain.mstrFlagFrm = "InstallFail"
+                    Me.Close()
+                    Exit Sub
                 End Try
 
                 Me.prgInstalling.Value = 40
                 Me.Refresh()
                 Me.Cursor = Cursors.WaitCursor
 
-                '//Delete config file.
-                If System.IO.File.Exists(Common.SubMain.strPath + "\" + Common.SubMain.mstrConfigFileName) Then
-                    ' The writer below opens in append mode, so the old file must be gone first or
+                '//Delete a new config file left by an earlier run; the old one is replaced once the new one is written.
+                If System.IO.File.Exists(Common.SubMain.strPath + "\" + Common.SubMain.mstrConfigFileName + ".new") Then
+                    ' The writer below opens in append mode, so the new file must be gone first or
                     ' the lines would be added after its old content.
-                    System.IO.File.Delete(Common.SubMain.strPath + "\" + Common.SubMain.mstrConfigFileName)
+                    System.IO.File.Delete(Common.SubMain.strPath + "\" + Common.SubMain.mstrConfigFileName + ".new")
                 End If
                 Me.prgInstalling.Value = 50
                 Me.Refresh()
@@ -127,7 +133,7 @@ Public Class frmInstalling
                 '//Update config file.
                 Try
                     ' Encoding.UTF8 writes a byte order mark at the start of the new file.
-                    ssw = New System.IO.StreamWriter(Common.SubMain.strPath + "\" + Common.SubMain.mstrConfigFileName, True, System.Text.Encoding.UTF8)
+                    ssw = New System.IO.StreamWriter(Common.SubMain.strPath + "\" + Common.SubMain.mstrConfigFileName + ".new", True, System.Text.Encoding.UTF8)
                     Me.prgInstalling.Value = 55
                     Me.Refresh()
                     Me.Cursor = Cursors.WaitCursor
@@ -142,6 +148,7 @@ Public Class frmInstalling
                         ssw.WriteLine(otherData(KK))
                     Next
                     ssw.Close()
+                    System.IO.File.Replace(Common.SubMain.strPath + "\" + Common.SubMain.mstrConfigFileName + ".new", Common.SubMain.strPath + "\" + Common.SubMain.mstrConfigFileName, Nothing)
                     Me.prgInstalling.Value = 70
                     Me.Refresh()
                     Me.Cursor = Cursors.WaitCursor
@@ -187,8 +194,8 @@ Public Class frmInstalling
         Catch Errx As Exception
             Common.SubMain.mintXLocation = Me.Location.X
             Common.SubMain.mintYLocation = Me.Location.Y
-            ' Any exception not caught by an inner block moves on to the "Installed" screen, not
-            ' "InstallFail".
+            ' Any exception not caught by an inner block sets "Installed". No screen has that name,
+            ' so InstallProcess shows the failure screen through its Case Else.
             Common.SubMain.mstrFlagFrm = "Installed"
             Me.Close()
 

@@ -92,8 +92,8 @@ Public Class frmWelcome
             objUserReg = New Common.UserRegistryKey(SubMain.mstrInstallKey, "UserName")
             SubMain.strUserName = objFix.GetRegValue(objUserReg)
             objUserReg = New Common.UserRegistryKey(SubMain.mstrInstallKey, "Port")
-            ' CInt throws on a non-numeric or empty value. The Catch below then logs it but
-            ' neither sets a flag nor closes the form.
+            ' CInt throws on a non-numeric or empty value. The Catch below then logs it, sets
+            ' the ErrorFixPack1_3 flag and closes the form.
             SubMain.intPort = CInt(objFix.GetRegValue(objUserReg))
             objUserReg = New Common.UserRegistryKey(SubMain.mstrInstallKey, "Password")
             SubMain.strPassword = ""
@@ -153,6 +153,8 @@ Public Class frmWelcome
             ISecEvent.EventLogInfo.Message = "ISec サーバーのインストールに失敗しました。"
             Dim objEvent As New ISecEvent.EventLogOperator
             objEvent.WriteInformation()
+            SubMain.mstrFlagFrm = "ErrorFixPack1_3"
+            Me.Close()
         End Try
     End Sub
 

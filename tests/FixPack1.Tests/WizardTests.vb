@@ -60,23 +60,31 @@ Public Class WizardTests
     <Theory>
     <InlineData("1.1.2.0", "ErrorFixPack1_4")>
     <InlineData(Nothing, "ErrorFixPack1_3")>
-    Public Sub NextProcessStopsWhenFixPackOrBaseProductIsAbsent(ByVal strVersion As String, ByVal strFlag As String)
+    <InlineData("1.1.0.0", "ErrorFixPack1_3", "Port")>
+    Public Sub NextProcessStopsWhenFixPackOrBaseProductIsAbsent(ByVal strVersion As String, ByVal strFlag As String, Optional ByVal strEmpty As String = Nothing)
         If strVersion Is Nothing Then
             Registry.LocalMachine.DeleteSubKeyTree(SubMain.mstrInstallKey)
         Else
             objBox.Seed(strVersion)
         End If
+        If strEmpty IsNot Nothing Then Registry.SetValue("HKEY_LOCAL_MACHINE\" & SubMain.mstrInstallKey, strEmpty, "")
         Dim objForm As New frmWelcome
         objForm.NextProcess()
         Assert.Equal(strFlag, SubMain.mstrFlagFrm)
     End Sub
 
-    <Fact>
-    Public Sub NextProcessWritesTheTraceFileTheConfigNames()
+    <Theory>
+    <InlineData("")>
+    <InlineData("  ")>
+    Public Sub NextProcessWritesTheTraceFileTheConfigNames(ByVal strIndent As String)
         Dim strTrace As String = Path.Combine(objBox.ServerPath, "DALNORA.LOG")
         File.Delete(strTrace)
+        Dim strConfig As String = Path.Combine(SubMain.mstrSource, SubMain.mstrConfigFileName)
+        Dim strSaved As String = File.ReadAllText(strConfig)
+        File.WriteAllText(strConfig, strSaved.Replace("ISec", strIndent & "ISec"))
         Dim objForm As New frmWelcome
         objForm.NextProcess()
+        File.WriteAllText(strConfig, strSaved)
         Dim strText As String = File.ReadAllText(strTrace)
         Assert.Contains("Begin Log", strText)
         Assert.Contains("Trace Level : 2", strText)
@@ -97,14 +105,17 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
-    ''' An iisreset that fails for one argument comes first on PATH. A timer closes the error box
-    ''' StopIIS or StartIIS shows, and the step ends on the InstallFail screen.
+    ''' An iisreset that fails for one argument comes first on PATH, or a document is missing from
+    ''' the package. A timer closes the error box shown, and the step ends on the InstallFail screen.
     ''' </summary>
     <Theory>
     <InlineData("/stop")>
     <InlineData("/start")>
-    Public Sub InstallProcessingEndsOnInstallFailWhenIisresetFails(ByVal strFailing As String)
+    <InlineData("LICENSE.TXT")>
+    Public Sub InstallProcessingEndsOnInstallFailWhenAStepFails(ByVal strFailing As String)
         SubMain.strPath = objBox.ServerPath
+        Dim strDoc As String = Path.Combine(objBox.PackagePath, strFailing.TrimStart("/"c))
+        If File.Exists(strDoc) Then File.Move(strDoc, strDoc & "~")
         Dim strBin As String = Path.Combine(objBox.Root, "failing")
         Directory.CreateDirectory(strBin)
         File.WriteAllText(Path.Combine(strBin, "iisreset"), "#!/bin/sh" & vbLf & "[ ""$1"" = """ & strFailing & """ ] && exit 1" & vbLf & "exit 0" & vbLf)
@@ -126,6 +137,7 @@ Public Class WizardTests
         Finally
             objTimer.Dispose()
             Environment.SetEnvironmentVariable("PATH", strPath)
+            If File.Exists(strDoc & "~") Then File.Move(strDoc & "~", strDoc)
         End Try
         Assert.Equal({Messages.STR_ERROR_TITLE}, lstShown)
         Assert.Equal("InstallFail", SubMain.mstrFlagFrm)
@@ -137,13 +149,15 @@ Public Class WizardTests
     <Theory>
     <InlineData("false", 0)>
     <InlineData("true", 1)>
-    Public Sub EventLogEntriesFollowThePackageKey(ByVal strEnabled As String, ByVal intEntries As Integer)
-        Dim strLog As String = Path.Combine(objBox.Root, "eventlog-" & strEnabled)
+    <InlineData("false", 0, "  ")>
+    <InlineData("true", 1, "  ")>
+    Public Sub EventLogEntriesFollowThePackageKey(ByVal strEnabled As String, ByVal intEntries As Integer, Optional ByVal strIndent As String = "")
+        Dim strLog As String = Path.Combine(objBox.Root, "eventlog-" & strEnabled & strIndent.Length)
         Dim strConfig As String = Path.Combine(SubMain.mstrSource, SubMain.mstrConfigFileName)
         Dim strSaved As String = File.ReadAllText(strConfig)
         Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & strLog)
         Try
-            File.WriteAllText(strConfig, "ISecInstallerEventLogEnabled=" & strEnabled & vbCrLf & "ISecServerEventLogLevel=3" & vbCrLf)
+            File.WriteAllText(strConfig, strIndent & "ISecInstallerEventLogEnabled=" & strEnabled & vbCrLf & strIndent & "ISecServerEventLogLevel=3" & vbCrLf)
             Dim objEvent As New ISecEvent.EventLogOperator
             objEvent.Init()
             ISecEvent.EventLogInfo.ID = 6201

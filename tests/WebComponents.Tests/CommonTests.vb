@@ -55,6 +55,8 @@ Public Class CommonTests
         Dim objFormat As New FormatDateTime
         Assert.Matches("^\d{4}/\d\d/\d\d \d\d:\d\d:\d\d$", objFormat.ConvertStr("not a date"))
         Assert.Null(objFormat.FormatDateStr2("not a date"))
+        Assert.Matches("^\d{4}年\d\d月\d\d日$", objFormat.FormatDateStr("not a date"))
+        Assert.Matches("^\d{4}/\d\d/\d\d \d\d:\d\d:\d\d$", objFormat.DateUpDown("2007/03/04", Integer.MaxValue))
         Assert.Null(objFormat.ConvertToTimeStampFormat(Nothing))
     End Sub
 

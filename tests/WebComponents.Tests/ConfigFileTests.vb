@@ -15,6 +15,7 @@ Public Class ConfigFileTests
         ReadConfigFile.TraceLevelKeyValue = 1
         ReadConfigFile.EventLogLevelKeyValue = 1
         ReadConfigFile.LDAPAuthKeyValue = False
+        ReadConfigFile.DBPKeyValue = "password"
     End Sub
 
     <Fact>
@@ -37,8 +38,8 @@ Public Class ConfigFileTests
         Assert.True(ReadConfigFile.blnKeyStatus(3))
         Assert.Equal("isec", ReadConfigFile.DBUIDKeyValue)
         Assert.False(ReadConfigFile.blnKeyStatus(4))
-        Assert.Equal("password", ReadConfigFile.DBPKeyValue)
-        Assert.False(ReadConfigFile.blnKeyStatus(5))
+        Assert.Equal("pass=word", ReadConfigFile.DBPKeyValue)
+        Assert.True(ReadConfigFile.blnKeyStatus(5))
         Assert.Equal("1.1.2.0", ReadConfigFile.VerKeyValue)
         Assert.Equal(1, ReadConfigFile.TraceLevelKeyValue)
         Assert.Equal(2, ReadConfigFile.EventLogLevelKeyValue)

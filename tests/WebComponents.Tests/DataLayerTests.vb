@@ -141,7 +141,7 @@ Public Class DataLayerTests
         AddUser("s1", "G1", "a", "ap")
         Assert.True(UserOperator.UpdateUserPassword("s1", "pw", "it's\x", S))
         Assert.Equal("it's\x", UserOperator.GetUserInfoBySerialNo("s1", S).Password)
-        UserOperator.UpdateUserPassword("s1", "wrong", "other", S)
+        Assert.False(UserOperator.UpdateUserPassword("s1", "wrong", "other", S))
         UserOperator.UpdateUserPassword("s1", "it's\x", "new", S)
         Assert.Equal("new", UserOperator.GetUserInfoBySerialNo("s1", S).Password)
     End Sub
@@ -209,6 +209,13 @@ Public Class DataLayerTests
         Dim k As JobInfo = JobOperator.GetJobInfoByID(j.JobID, S)
         Assert.Equal({j.JobID.ToString(), "second.doc", "taro"}, {k.JobID.ToString(), k.DocumentName, k.UserName})
         Assert.Equal("first.doc", JobOperator.GetJobInfoByID(j.JobID - 1, S).DocumentName)
+        ' A missing job gives Nothing, and its error stays on the thread that asked for it.
+        Dim objOperator As New JobOperator With {.GetError = ""}
+        Dim objMissing As New JobInfo
+        Dim objThread As New Threading.Thread(Sub() objMissing = JobOperator.GetJobInfoByID(j.JobID + 1, S))
+        objThread.Start() : objThread.Join()
+        Assert.Null(objMissing)
+        Assert.Equal("", objOperator.GetError)
     End Sub
 
     <Fact>
@@ -289,6 +296,16 @@ Public Class DataLayerTests
         Assert.Equal("C:\docs\a.txt", Col(db.GetJobInfoByAdmin_New("", "", "ALL", ev, "3"c, "D"c, "C:\docs", S, 100), "DocumentName"))
         Assert.Equal(1L, db.CountJobInfoByAdmin("", "", "ALL", ev, "3"c, "D"c, "C:\docs", S))
     End Sub
+
+    ' A job ID of five digits is found by its number.
+    <Fact>
+    Public Sub JobListings_SearchWordAFiveDigitJobID_FindsItsJob()
+        AddUsersAndJobs()
+        Exec("UPDATE JobInfo SET JobID = 12345 WHERE DocumentName = ?", "memo.txt")
+        Dim ev() As Integer = {0, 0, 0}
+        Assert.Equal("memo.txt", Col(db.GetJobInfoBySerialNo("", "", "s1", ev, "3"c, "D"c, "12345", S), "DocumentName"))
+        Assert.Equal(1L, db.CountJobInfoByAdmin("", "", "ALL", ev, "3"c, "D"c, "12345", S))
+    End Sub
 #End Region
 
 #Region "Settings and printers"
@@ -312,6 +329,7 @@ Public Class DataLayerTests
         Assert.True(db.AddPrinter("P-b", "1"c, "0"c, S))
         db.AddPrinter("P-a", "0"c, "1"c, S)
         db.AddPrinter("P-c", "1"c, "1"c, S)
+        Assert.False(db.AddPrinter("P-c", "0"c, "0"c, S))
         Assert.True(db.CheckPrintersTableExist(S))
         Assert.Equal("P-a,P-b,P-c", Col(db.GetPrinters(S), "PrinterName"))
         Assert.Equal("P-c,P-b,P-a", Col(db.GetPrintersWithOrder(1, "a"c, S), "PrinterName"))
@@ -329,11 +347,22 @@ Public Class DataLayerTests
         Assert.Equal(ConnectionState.Open, objFirst.State)
         Assert.Same(objFirst, New SPSDB2Provider().GetConnection("dl-session"))
         db.ClearConnection("dl-session")
+        Assert.Equal(ConnectionState.Closed, objFirst.State)
         Assert.NotSame(objFirst, db.GetConnection("dl-session"))
         db.ClearConnection("dl-session")
         ReadConfigFile.DBPKeyValue = "wrong"
         Assert.Null(db.GetConnection("dl-bad"))
-        Assert.Equal(0, db.GetUserInfoBySerialNo("s1", "dl-bad").Tables.Count)
+        Assert.Null(db.GetUserInfoBySerialNo("s1", "dl-bad"))
+        ' Without a connection every read gives Nothing and every write False.
+        Dim ev() As Integer = {0, 0, 0}
+        Assert.Null(UserOperator.GetUserInfoBySerialNo("s1", "dl-bad"))
+        Assert.All({db.GetPrinters("dl-bad"), db.GetEventMessages("dl-bad"), db.GetJobInfoByJobID(1, "dl-bad"),
+                    db.GetJobInfoBySerialNoForCSV("", "", "s1", ev, "1"c, "A"c, "", "dl-bad"),
+                    db.GetJobInfoByAppSerialNo_New("", "", "ap", ev, "1"c, "A"c, "", "dl-bad", 10),
+                    db.GetJobInfoByAdminForCSV("", "", "ALL", ev, "1"c, "A"c, "", "dl-bad")}, Sub(ds) Assert.Null(ds))
+        Assert.All({UserOperator.UpdateUserPagesCurrent("s1", 1, "dl-bad"), db.UpdateSysSetting(45, "x", "dl-bad"),
+                    db.ResetUsers("dl-bad"), db.DeletePrinter("P-a", "dl-bad"),
+                    JobOperator.DeleteJobByDate("2024/01/01 00:00:00", "2024/12/31 23:59:59", "dl-bad")}, Sub(b) Assert.False(b))
         db.ClearConnection("dl-bad")
     End Sub
 #End Region
@@ -368,9 +397,10 @@ Public Class DataLayerTests
     <Theory>
     <InlineData(1)>
     <InlineData(1000)>
+    <InlineData(-1000)>
     Public Sub GetResetTimeInterval_MillisecondsToTheResetCapped(ByVal intHours As Integer)
         SetReset(1, Now.AddHours(intHours).ToString("yyyy-MM-dd HH:mm:ss"))
-        Dim dblExpected As Double = Math.Min(intHours * 3600000.0, Integer.MaxValue)
+        Dim dblExpected As Double = Math.Max(Math.Min(intHours * 3600000.0, Integer.MaxValue), Integer.MinValue)
         Assert.InRange(LimitationOfPrintingOperator.GetResetTimeInterval(S), dblExpected - 5000, dblExpected)
     End Sub
 

@@ -34,6 +34,7 @@ Public Class LdapTests
 
     <Theory>
     <InlineData(1)>
+    <InlineData(2)>
     <InlineData(3)>
     <InlineData(4)>
     Public Sub LDAPAuthentication_AnonymousFlag_IgnoresUser(ByVal intType As Integer)

@@ -38,6 +38,7 @@ Public Class TraceAndEventLogTests
         Assert.Matches("1   \d\d:\d\d:\d\d  strUser +alice", strLog)
         Assert.Contains("In Exception: False", strLog)
         Assert.Contains("End Method", strLog)
+        Assert.False(strLog.Contains(ChrW(&HFEFF)))
     End Sub
 
     <Fact>

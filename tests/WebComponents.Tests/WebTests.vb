@@ -110,7 +110,7 @@ Public Class WebTests
         Dim ds As DataSet = JobTable()
         Dim a() As String = JobRow(ds.Tables(0), 1, "1", 2, "2024-04-01 09:05:07", 3, "2024-04-01 09:05:07", 5, "PC, 01",
                                    9, "0000/00/00 00:00:00", 15, "2", 16, "3", 30, "1")
-        Dim b() As String = JobRow(ds.Tables(0), 1, "2", 2, "2024-12-31 23:59:58", 3, "2024-12-31 23:59:58", 15, "1", 16, "1")
+        Dim b() As String = JobRow(ds.Tables(0), 1, "2", 2, "2024-12-31 23:59:58", 3, "2024-12-31 23:59:58", 5, ",PC02", 15, "1", 16, "1")
         Dim blnResult As Boolean
         Dim strCSV As String = objHost.ExportToCSV(ds, blnResult)
 
@@ -124,7 +124,7 @@ Public Class WebTests
         a(1) = "Held on the server" : a(2) = "2024/04/01" : a(3) = "09:05:07" : a(5) = """PC, 01""" : a(9) = " "
         a(15) = "カラー" : a(16) = "長辺とじ両面印刷" : a(30) = "一時保留後に印刷"
         a(22) = " " : a(23) = " " : a(24) = " "
-        b(1) = "Printed" : b(2) = "2024/12/31" : b(3) = "23:59:58" : b(15) = "モノクロ" : b(16) = "片面印刷" : b(30) = " "
+        b(1) = "Printed" : b(2) = "2024/12/31" : b(3) = "23:59:58" : b(5) = """,PC02""" : b(15) = "モノクロ" : b(16) = "片面印刷" : b(30) = " "
         b(12) = " " : b(17) = " " : b(22) = " " : b(23) = " " : b(24) = " "
         Assert.Equal(strHeadings & vbCrLf & String.Join(",", a) & vbCrLf & String.Join(",", b) & vbCrLf, strCSV)
     End Sub

@@ -35,6 +35,7 @@ Module SubMain
                 End If
 
             End If
+            GC.KeepAlive(objAppMutex)
 
         Catch ex As Exception
 

@@ -156,7 +156,7 @@ Public Class EventLogOperator
                     ' InStr is 1-based, so its result is the 0-based index just past "=". For
                     ' example, in "ISecInstallerEventLogEnabled=false" the "=" is at 29, and
                     ' Substring(29) gives "false". With no "=", the whole line is taken.
-                    Dim strTemp As String = strRecord.Substring(InStr(arrStr(I), "=")).Trim
+                    Dim strTemp As String = strRecord.Substring(InStr(strRecord, "=")).Trim
 
                     ' Only "false", in any letter case, disables logging. Any other value enables
                     ' it.
@@ -175,7 +175,7 @@ Public Class EventLogOperator
 
                 If InStr(strRecord, Common.SubMain.strEventLogLevelKey) > 0 Then
 
-                    Dim strTemp As String = strRecord.Substring(InStr(arrStr(I), "=")).Trim
+                    Dim strTemp As String = strRecord.Substring(InStr(strRecord, "=")).Trim
 
                     ' A non-numeric value leaves the level unchanged. IsNumeric accepts "2.6",
                     ' which CInt rounds to 3.

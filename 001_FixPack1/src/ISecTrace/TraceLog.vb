@@ -35,14 +35,14 @@ Public Class TraceLog
                 If InStr(strTempString, FixPack1.Common.SubMain.strTraceEnabledKey) > 0 Then
                     ' InStr is 1-based, so using the position of "=" as a start index skips the
                     ' "=" itself. For "Level=2" it returns 6, and Substring(6) gives "2".
-                    strEnable = strTempString.Substring(InStr(strVar(y), "=")).Trim
+                    strEnable = strTempString.Substring(InStr(strTempString, "=")).Trim
                 End If
                 ' A level that is not numeric leaves the value passed in unchanged.
-                If InStr(strTempString, FixPack1.Common.SubMain.strTraceLevelKey) > 0 AndAlso IsNumeric(strTempString.Substring(InStr(strVar(y), "=")).Trim) Then
-                    iLevel = CInt(strTempString.Substring(InStr(strVar(y), "=")).Trim)
+                If InStr(strTempString, FixPack1.Common.SubMain.strTraceLevelKey) > 0 AndAlso IsNumeric(strTempString.Substring(InStr(strTempString, "=")).Trim) Then
+                    iLevel = CInt(strTempString.Substring(InStr(strTempString, "=")).Trim)
                 End If
                 If InStr(strTempString, FixPack1.Common.SubMain.strTraceFilePathNameKey) > 0 Then
-                    strTraceFileName = strTempString.Substring(InStr(strVar(y), "=")).Trim
+                    strTraceFileName = strTempString.Substring(InStr(strTempString, "=")).Trim
                     If Not objFixProcess.CheckString(strTraceFileName) Then
                         strTraceFileName = FixPack1.Common.SubMain.strTraceFileName
                     End If

@@ -41,6 +41,7 @@ Partial Public Class SPSDB2Provider
                 Try
                     myCommand.Fill(ds)
                 Catch ex As Exception
+                    Throw
                 Finally
                     ' Exit stays inside the If because Monitor.Exit throws
                     ' SynchronizationLockException when the thread does not hold the lock.
@@ -105,6 +106,7 @@ Partial Public Class SPSDB2Provider
                 Try
                     myCommand.Fill(ds)
                 Catch ex As Exception
+                    Throw
                 Finally
                     System.Threading.Monitor.Exit(objSynchDB2)
                 End Try
@@ -148,6 +150,7 @@ Partial Public Class SPSDB2Provider
                 Try
                     myCommand.Fill(ds)
                 Catch ex As Exception
+                    Throw
                 Finally
                     System.Threading.Monitor.Exit(objSynchDB2)
                 End Try
@@ -245,13 +248,11 @@ Partial Public Class SPSDB2Provider
                     ' GetConnection must return an open connection.
                     OleDbCommand.ExecuteNonQuery()
                 Catch ex As Exception
+                    Throw
                 Finally
                     System.Threading.Monitor.Exit(objSynchDB2)
                 End Try
             End If
-            System.Threading.Monitor.Enter(Me)
-            OleDbCommand.ExecuteNonQuery()
-            System.Threading.Monitor.Exit(Me)
             myTraceLog.AddEndDateTime(Now())
             myTraceLog.ExportMethodInfo()
 
@@ -293,6 +294,7 @@ Partial Public Class SPSDB2Provider
                 Try
                     OleDbCommand.ExecuteNonQuery()
                 Catch ex As Exception
+                    Throw
                 Finally
                     System.Threading.Monitor.Exit(objSynchDB2)
                 End Try
@@ -333,6 +335,7 @@ Partial Public Class SPSDB2Provider
                 Try
                     OleDbCommand.ExecuteNonQuery()
                 Catch ex As Exception
+                    Throw
                 Finally
                     System.Threading.Monitor.Exit(objSynchDB2)
                 End Try

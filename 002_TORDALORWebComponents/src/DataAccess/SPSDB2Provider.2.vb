@@ -116,7 +116,7 @@ Namespace DataAccess
                         myOleDbDataAdapter.Fill(myDataSet, "Users")
 
                     Catch ex1 As Exception
-
+                        Throw
                     Finally
                         System.Threading.Monitor.Exit(objSynchDB2)
                     End Try
@@ -185,7 +185,7 @@ Namespace DataAccess
                         myOleDbCommand.ExecuteNonQuery()
 
                     Catch ex1 As Exception
-
+                        Throw
                     Finally
                         System.Threading.Monitor.Exit(objSynchDB2)
                     End Try
@@ -220,6 +220,7 @@ Namespace DataAccess
             ' DEBUG FILE
             Dim objTraceOperator As New TraceOperator
             Dim strSQL As String = ""
+            Dim intRows As Integer = 0
 
             Try
 
@@ -247,10 +248,10 @@ Namespace DataAccess
                 blnEnteredOK = System.Threading.Monitor.TryEnter(objSynchDB2, TimeOutSyn)
                 If blnEnteredOK Then
                     Try
-                        myOleDbCommand.ExecuteNonQuery()
+                        intRows = myOleDbCommand.ExecuteNonQuery()
 
                     Catch ex1 As Exception
-
+                        Throw
                     Finally
                         System.Threading.Monitor.Exit(objSynchDB2)
                     End Try
@@ -261,7 +262,8 @@ Namespace DataAccess
                 objTraceOperator.ExportMethodInfo()
                 'EndDEBUG 
 
-                Return True
+                ' No row changes when the old password does not match.
+                Return intRows > 0
             Catch e As Exception
                 'DEBUG 
                 objTraceOperator.InException = True
@@ -305,7 +307,7 @@ Namespace DataAccess
                         myOleDbCommand.ExecuteNonQuery()
 
                     Catch ex1 As Exception
-
+                        Throw
                     Finally
                         System.Threading.Monitor.Exit(objSynchDB2)
                     End Try
@@ -370,7 +372,7 @@ Namespace DataAccess
                         myOleDbCommand.ExecuteNonQuery()
 
                     Catch ex1 As Exception
-
+                        Throw
                     Finally
                         System.Threading.Monitor.Exit(objSynchDB2)
                     End Try
@@ -429,7 +431,7 @@ Namespace DataAccess
                         myOleDbDataAdapter.Fill(myDataSet, "JobInfo")
 
                     Catch ex1 As Exception
-
+                        Throw
                     Finally
                         System.Threading.Monitor.Exit(objSynchDB2)
                     End Try
@@ -501,7 +503,7 @@ Namespace DataAccess
                         myOleDbDataAdapter.Fill(myDataSet, "JobInfo")
 
                     Catch ex1 As Exception
-
+                        Throw
                     Finally
                         System.Threading.Monitor.Exit(objSynchDB2)
                     End Try

@@ -116,7 +116,7 @@ Namespace DataAccess
 
                     strSQL &= " AND ("
 
-                    strSQL &= " CAST(JobInfo.JobID AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " CAST(JobInfo.JobID AS CHAR(11)) like '%" & strSearchWords & "%'"
 
                     If Not (arrEventID Is Nothing) Then
                         If arrEventID.Length > 0 Then
@@ -135,14 +135,14 @@ Namespace DataAccess
                     strSQL &= " OR JobInfo.EventTime like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.EndTime like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.DocumentName like '%" & strSearchWords & "%'"
-                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PaperName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PaperSize like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PrinterName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PortName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.Application like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.OS like '%" & strSearchWords & "%'"
-                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.ApproverName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.SoftwareVersion like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.SettingVersion like '%" & strSearchWords & "%'"
@@ -192,6 +192,7 @@ Namespace DataAccess
                         'Get Job Information by Event Type 
                         adpJobInfo.Fill(ds)
                     Catch excp As Exception
+                        Throw
                     Finally
                         'Must always release the lock.
                         Monitor.Exit(objSynchDB2)
@@ -319,7 +320,7 @@ Namespace DataAccess
 
                     strSQL &= " AND ("
 
-                    strSQL &= " CAST(JobInfo.JobID AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " CAST(JobInfo.JobID AS CHAR(11)) like '%" & strSearchWords & "%'"
 
                     If Not (arrEventID Is Nothing) Then
                         If arrEventID.Length > 0 Then
@@ -338,14 +339,14 @@ Namespace DataAccess
                     strSQL &= " OR JobInfo.EventTime like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.EndTime like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.DocumentName like '%" & strSearchWords & "%'"
-                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PaperName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PaperSize like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PrinterName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PortName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.Application like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.OS like '%" & strSearchWords & "%'"
-                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.ApproverName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.SoftwareVersion like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.SettingVersion like '%" & strSearchWords & "%'"
@@ -386,13 +387,14 @@ Namespace DataAccess
                 '++++ Trace SQL String
                 TraceOpr.AddVariable("strSQL", strSQL)
 
-                If Not ExportToCSV_New(exportcolumnheadings, strFileName, strSQL, strCurSessionID) Then
+                Dim blnExported As Boolean = ExportToCSV_New(exportcolumnheadings, strFileName, strSQL, strCurSessionID)
+                If Not blnExported Then
                     TraceOpr.AddVariable("Error: ", "Error when export data to .CSV file.")
                 End If
 
                 TraceOpr.AddEndDateTime(Now)
                 TraceOpr.ExportMethodInfo()
-                Return True
+                Return blnExported
             Catch ex As Exception
                 TraceOpr.InException = True
                 strErrMsg = ex.ToString
@@ -499,7 +501,7 @@ Namespace DataAccess
 
                     strSQL &= " AND ("
 
-                    strSQL &= " CAST(JobInfo.JobID AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " CAST(JobInfo.JobID AS CHAR(11)) like '%" & strSearchWords & "%'"
 
                     If Not (arrEventID Is Nothing) Then
                         If arrEventID.Length > 0 Then
@@ -518,14 +520,14 @@ Namespace DataAccess
                     strSQL &= " OR JobInfo.EventTime like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.EndTime like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.DocumentName like '%" & strSearchWords & "%'"
-                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PaperName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PaperSize like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PrinterName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PortName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.Application like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.OS like '%" & strSearchWords & "%'"
-                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.ApproverName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.SoftwareVersion like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.SettingVersion like '%" & strSearchWords & "%'"
@@ -575,6 +577,7 @@ Namespace DataAccess
                         adpJobInfo.Fill(ds)
                     Catch excp As Exception
                         EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, excp.Message.ToString, "GetJobInfoBySerialNo()", EventLogEntryType.Error, 5002)
+                        Throw
                     Finally
                         'Must always release the lock.
                         Monitor.Exit(objSynchDB2)

@@ -88,7 +88,7 @@ Namespace DataAccess
                     strSQL &= " AND ("
                     ' CAST turns the numeric column into text so LIKE can compare it with the
                     ' search value.
-                    strSQL &= " CAST(JobInfo.JobID AS CHAR(4)) like ?"
+                    strSQL &= " CAST(JobInfo.JobID AS CHAR(11)) like ?"
                     lstParams.Add(strLikeValue)
                     If Not (intEventIDsContainSearchWord Is Nothing) Then
                         If intEventIDsContainSearchWord.Length > 0 Then
@@ -120,7 +120,7 @@ Namespace DataAccess
                     lstParams.Add(strLikeValue)
                     strSQL &= " OR JobInfo.DocumentName like ?"
                     lstParams.Add(strLikeValue)
-                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(4)) like ?"
+                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(11)) like ?"
                     lstParams.Add(strLikeValue)
                     strSQL &= " OR JobInfo.PaperName like ?"
                     lstParams.Add(strLikeValue)
@@ -134,7 +134,7 @@ Namespace DataAccess
                     lstParams.Add(strLikeValue)
                     strSQL &= " OR JobInfo.OS like ?"
                     lstParams.Add(strLikeValue)
-                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(4)) like ?"
+                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(11)) like ?"
                     lstParams.Add(strLikeValue)
                     strSQL &= " OR JobInfo.ApproverName like ?"
                     lstParams.Add(strLikeValue)
@@ -284,7 +284,7 @@ Namespace DataAccess
                     Dim strLikeValue As String = "%" & strSearchWords & "%"
                     intEventIDsContainSearchWord = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     strSQL &= " AND ("
-                    strSQL &= " CAST(JobInfo.JobID AS CHAR(4)) like ?"
+                    strSQL &= " CAST(JobInfo.JobID AS CHAR(11)) like ?"
                     lstParams.Add(strLikeValue)
                     If Not (intEventIDsContainSearchWord Is Nothing) Then
                         If intEventIDsContainSearchWord.Length > 0 Then
@@ -313,7 +313,7 @@ Namespace DataAccess
                     lstParams.Add(strLikeValue)
                     strSQL &= " OR JobInfo.DocumentName like ?"
                     lstParams.Add(strLikeValue)
-                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(4)) like ?"
+                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(11)) like ?"
                     lstParams.Add(strLikeValue)
                     strSQL &= " OR JobInfo.PaperName like ?"
                     lstParams.Add(strLikeValue)
@@ -327,7 +327,7 @@ Namespace DataAccess
                     lstParams.Add(strLikeValue)
                     strSQL &= " OR JobInfo.OS like ?"
                     lstParams.Add(strLikeValue)
-                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(4)) like ?"
+                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(11)) like ?"
                     lstParams.Add(strLikeValue)
                     strSQL &= " OR JobInfo.ApproverName like ?"
                     lstParams.Add(strLikeValue)
@@ -350,19 +350,19 @@ Namespace DataAccess
                     cmd.Parameters.AddWithValue("?", If(strParam, ""))
                 Next
                 cnn.Open()
-                Dim re As OleDbDataReader = cmd.ExecuteReader
+                Dim re As OleDbDataReader
                 Try
-                    ' An empty result leaves the count at 0; a read error is logged and also
-                    ' yields 0.
+                    re = cmd.ExecuteReader
+                    ' An empty result leaves the count at 0; a query or read error is logged and
+                    ' also yields 0.
                     If re.Read Then
                         lngCountJobInfo = CLng(re("CountJobInfo"))
                     End If
                 Catch ex As Exception
                     EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, ex.Message.ToString, "GetJobInfoBySerialNo()", EventLogEntryType.Error, 5002)
                 Finally
-
+                    cnn.Close()
                 End Try
-                cnn.Close()
 
                 objTraceManager.AddEndDateTime(Now())
                 objTraceManager.ExportMethodInfo()
@@ -457,7 +457,7 @@ Namespace DataAccess
                     Dim strLikeValue As String = "%" & strSearchWords & "%"
                     intEventIDsContainSearchWord = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     strSQL &= " AND ("
-                    strSQL &= " CAST(JobInfo.JobID AS CHAR(4)) like ?"
+                    strSQL &= " CAST(JobInfo.JobID AS CHAR(11)) like ?"
                     lstParams.Add(strLikeValue)
                     If Not (intEventIDsContainSearchWord Is Nothing) Then
                         If intEventIDsContainSearchWord.Length > 0 Then
@@ -486,7 +486,7 @@ Namespace DataAccess
                     lstParams.Add(strLikeValue)
                     strSQL &= " OR JobInfo.DocumentName like ?"
                     lstParams.Add(strLikeValue)
-                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(4)) like ?"
+                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(11)) like ?"
                     lstParams.Add(strLikeValue)
                     strSQL &= " OR JobInfo.PaperName like ?"
                     lstParams.Add(strLikeValue)
@@ -500,7 +500,7 @@ Namespace DataAccess
                     lstParams.Add(strLikeValue)
                     strSQL &= " OR JobInfo.OS like ?"
                     lstParams.Add(strLikeValue)
-                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(4)) like ?"
+                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(11)) like ?"
                     lstParams.Add(strLikeValue)
                     strSQL &= " OR JobInfo.ApproverName like ?"
                     lstParams.Add(strLikeValue)
@@ -549,10 +549,11 @@ Namespace DataAccess
                 blnEnteredOK = Monitor.TryEnter(objSynchDB2, TimeOutSyn)
                 If blnEnteredOK Then
                     Try
-                        ' Errors during this Fill are dropped without a log entry, and the caller
-                        ' receives the DataSet as filled so far.
+                        ' Errors during this Fill are rethrown to the Catch below, which logs them
+                        ' and returns Nothing.
                         objDataAdapter.Fill(phyPages)
                     Catch ex As Exception
+                        Throw
                     Finally
                         Monitor.Exit(objSynchDB2)
                     End Try

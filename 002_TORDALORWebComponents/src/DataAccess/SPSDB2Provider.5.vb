@@ -101,7 +101,7 @@ Namespace DataAccess
                     intEventIDSearched = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     strSearchWords = Replace(strSearchWords, "'", "''")
                     strSQL &= " AND ("
-                    strSQL &= " CAST(JobInfo.JobID AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " CAST(JobInfo.JobID AS CHAR(11)) like '%" & strSearchWords & "%'"
 
                     If Not intEventIDSearched Is Nothing Then
                         If intEventIDSearched.Length > 0 Then
@@ -121,14 +121,14 @@ Namespace DataAccess
                     strSQL &= " OR JobInfo.EventTime like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.EndTime like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.DocumentName like '%" & strSearchWords & "%'"
-                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PaperName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PaperSize like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PrinterName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PortName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.Application like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.OS like '%" & strSearchWords & "%'"
-                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.ApproverName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.SoftwareVersion like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.SettingVersion like '%" & strSearchWords & "%'"
@@ -164,14 +164,15 @@ Namespace DataAccess
 
                 objTraceOperator.AddVariable("strSQL", strSQL)
 
-                If Not ExportToCSV_New(exportcolumnheadings, strFileName, strSQL, strCurSessionID) Then
+                Dim blnExported As Boolean = ExportToCSV_New(exportcolumnheadings, strFileName, strSQL, strCurSessionID)
+                If Not blnExported Then
                     objTraceOperator.AddVariable("Error: ", "Error when export data to .CSV file.")
                 End If
 
                 objTraceOperator.AddEndDateTime(Now())
                 objTraceOperator.ExportMethodInfo()
 
-                Return True
+                Return blnExported
             Catch ex As Exception
                 objTraceOperator.InException = True
                 strErrMsg = ex.ToString
@@ -260,7 +261,7 @@ Namespace DataAccess
                     intEventIDSearched = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     strSearchWords = Replace(strSearchWords, "'", "''")
                     strSQL &= " AND ("
-                    strSQL &= " CAST(JobInfo.JobID AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " CAST(JobInfo.JobID AS CHAR(11)) like '%" & strSearchWords & "%'"
 
                     If Not intEventIDSearched Is Nothing Then
                         If intEventIDSearched.Length > 0 Then
@@ -280,14 +281,14 @@ Namespace DataAccess
                     strSQL &= " OR JobInfo.EventTime like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.EndTime like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.DocumentName like '%" & strSearchWords & "%'"
-                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PaperName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PaperSize like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PrinterName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PortName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.Application like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.OS like '%" & strSearchWords & "%'"
-                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.ApproverName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.SoftwareVersion like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.SettingVersion like '%" & strSearchWords & "%'"
@@ -333,6 +334,7 @@ Namespace DataAccess
                     myCmd.Fill(myData)
                 Catch ex As Exception
                     EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, ex.Message.ToString, "GetJobInfoByAppSerialNo()", EventLogEntryType.Error, 5002)
+                    Throw
                 Finally
                     Threading.Monitor.Exit(objSynchDB2)
                 End Try
@@ -432,7 +434,7 @@ Namespace DataAccess
                     intEventIDSearched = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     strSearchWords = Replace(strSearchWords, "'", "''")
                     strSQL &= " AND ("
-                    strSQL &= " CAST(JobInfo.JobID AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " CAST(JobInfo.JobID AS CHAR(11)) like '%" & strSearchWords & "%'"
 
                     If Not intEventIDSearched Is Nothing Then
                         If intEventIDSearched.Length > 0 Then
@@ -452,14 +454,14 @@ Namespace DataAccess
                     strSQL &= " OR JobInfo.EventTime like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.EndTime like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.DocumentName like '%" & strSearchWords & "%'"
-                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " OR CAST(JobInfo.Pages AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PaperName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PaperSize like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PrinterName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.PortName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.Application like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.OS like '%" & strSearchWords & "%'"
-                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL &= " OR CAST(JobInfo.PagesCurrent AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.ApproverName like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.SoftwareVersion like '%" & strSearchWords & "%'"
                     strSQL &= " OR JobInfo.SettingVersion like '%" & strSearchWords & "%'"
@@ -512,6 +514,7 @@ Namespace DataAccess
                         myCmd.Fill(myData)
                     Catch ex As Exception
                         EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, ex.Message.ToString, "GetJobInfoByAppSerialNo()", EventLogEntryType.Error, 5002)
+                        Throw
                     Finally
                         Threading.Monitor.Exit(objSynchDB2)
                     End Try

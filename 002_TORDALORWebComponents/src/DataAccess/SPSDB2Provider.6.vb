@@ -113,8 +113,8 @@ Namespace DataAccess
                     Dim strSearchPattern As String = "%" & strSearchWords & "%"
 
                     strSQL &= " AND ("
-                    ' Numeric columns are cast to CHAR(4) so LIKE can compare them as text.
-                    strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(4)) like ?"
+                    ' Numeric columns are cast to CHAR(11) so LIKE can compare them as text.
+                    strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(11)) like ?"
                     If Not sarrEventID Is Nothing AndAlso sarrEventID.Length > 0 Then
                         For x = 0 To sarrEventID.Length - 1 Step 1
                             ' Event IDs found through the search words are written in as numbers,
@@ -133,14 +133,14 @@ Namespace DataAccess
                     strSQL = strSQL & " OR JobInfo.EventTime like ?"
                     strSQL = strSQL & " OR JobInfo.EndTime like ?"
                     strSQL = strSQL & " OR JobInfo.DocumentName like ?"
-                    strSQL = strSQL & " OR CAST(JobInfo.Pages AS CHAR(4)) like ?"
+                    strSQL = strSQL & " OR CAST(JobInfo.Pages AS CHAR(11)) like ?"
                     strSQL = strSQL & " OR JobInfo.PaperName like ?"
                     strSQL = strSQL & " OR JobInfo.PaperSize like ?"
                     strSQL = strSQL & " OR JobInfo.PrinterName like ?"
                     strSQL = strSQL & " OR JobInfo.PortName like ?"
                     strSQL = strSQL & " OR JobInfo.Application like ?"
                     strSQL = strSQL & " OR JobInfo.OS like ?"
-                    strSQL = strSQL & " OR CAST(JobInfo.PagesCurrent AS CHAR(4)) like ?"
+                    strSQL = strSQL & " OR CAST(JobInfo.PagesCurrent AS CHAR(11)) like ?"
                     strSQL = strSQL & " OR JobInfo.ApproverName like ?"
                     strSQL = strSQL & " OR JobInfo.SoftwareVersion like ?"
                     strSQL = strSQL & " OR JobInfo.SettingVersion like ?"
@@ -168,8 +168,9 @@ Namespace DataAccess
                 ' Assign value to CommandTimeout.
                 objCommand.CommandTimeout = Me.intCommandTimeout
                 objConnection.Open()
-                Dim objDataReader As OleDbDataReader = objCommand.ExecuteReader()
+                Dim objDataReader As OleDbDataReader = Nothing
                 Try
+                    objDataReader = objCommand.ExecuteReader()
 
                     ' COUNT(*) returns a single row. lngResult stays 0 if that row cannot be read.
                     If objDataReader.Read() Then lngResult = CType(objDataReader("CountJobInfo"), Long)
@@ -180,11 +181,9 @@ Namespace DataAccess
                     EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, CStr(1), ex.Message.ToString, "GetJobInfoByAppSerialNo()", EventLogEntryType.Error, 5002)
 
                 Finally
-
+                    If Not objDataReader Is Nothing Then objDataReader.Close()
+                    objConnection.Close()
                 End Try
-
-                objDataReader.Close()
-                objConnection.Close()
 
                 objTraceOperator.AddEndDateTime(Now)
                 objTraceOperator.ExportMethodInfo()
@@ -324,7 +323,7 @@ Namespace DataAccess
                     Dim strSearchPattern As String = "%" & strSearchWords & "%"
 
                     strSQL &= " AND ("
-                    strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(4)) like ?"
+                    strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(11)) like ?"
                     If Not sarrEventID Is Nothing AndAlso sarrEventID.Length > 0 Then
                         For x = 0 To sarrEventID.Length - 1 Step 1
                             strSQL = strSQL & " OR JobInfo.EventID = " & sarrEventID(x)
@@ -340,14 +339,14 @@ Namespace DataAccess
                     strSQL = strSQL & " OR JobInfo.EventTime like ?"
                     strSQL = strSQL & " OR JobInfo.EndTime like ?"
                     strSQL = strSQL & " OR JobInfo.DocumentName like ?"
-                    strSQL = strSQL & " OR CAST(JobInfo.Pages AS CHAR(4)) like ?"
+                    strSQL = strSQL & " OR CAST(JobInfo.Pages AS CHAR(11)) like ?"
                     strSQL = strSQL & " OR JobInfo.PaperName like ?"
                     strSQL = strSQL & " OR JobInfo.PaperSize like ?"
                     strSQL = strSQL & " OR JobInfo.PrinterName like ?"
                     strSQL = strSQL & " OR JobInfo.PortName like ?"
                     strSQL = strSQL & " OR JobInfo.Application like ?"
                     strSQL = strSQL & " OR JobInfo.OS like ?"
-                    strSQL = strSQL & " OR CAST(JobInfo.PagesCurrent AS CHAR(4)) like ?"
+                    strSQL = strSQL & " OR CAST(JobInfo.PagesCurrent AS CHAR(11)) like ?"
                     strSQL = strSQL & " OR JobInfo.ApproverName like ?"
                     strSQL = strSQL & " OR JobInfo.SoftwareVersion like ?"
                     strSQL = strSQL & " OR JobInfo.SettingVersion like ?"
@@ -407,12 +406,13 @@ Namespace DataAccess
                 If blnEnteredOK = True Then
 
                     Try
-                        ' A failed Fill is logged here, and the method still returns the DataSet,
-                        ' possibly empty, rather than Nothing.
+                        ' A failed Fill is logged here and rethrown, so the method returns
+                        ' Nothing.
                         da.Fill(objData)
                     Catch ex As Exception
                         ' LogError
                         EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, CStr(1), ex.Message.ToString, "GetJobInfoByAdmin()", EventLogEntryType.Error, 5002)
+                        Throw
 
                     Finally
                         ' Exit runs only inside the branch where the lock was obtained, because
@@ -547,7 +547,7 @@ Namespace DataAccess
                     Dim strSearchPattern As String = "%" & strSearchWords & "%"
 
                     strSQL &= " AND ("
-                    strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(4)) like ?"
+                    strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(11)) like ?"
                     If Not sarrEventID Is Nothing AndAlso sarrEventID.Length > 0 Then
                         For x = 0 To sarrEventID.Length - 1 Step 1
                             strSQL = strSQL & " OR JobInfo.EventID = " & sarrEventID(x)
@@ -563,14 +563,14 @@ Namespace DataAccess
                     strSQL = strSQL & " OR JobInfo.EventTime like ?"
                     strSQL = strSQL & " OR JobInfo.EndTime like ?"
                     strSQL = strSQL & " OR JobInfo.DocumentName like ?"
-                    strSQL = strSQL & " OR CAST(JobInfo.Pages AS CHAR(4)) like ?"
+                    strSQL = strSQL & " OR CAST(JobInfo.Pages AS CHAR(11)) like ?"
                     strSQL = strSQL & " OR JobInfo.PaperName like ?"
                     strSQL = strSQL & " OR JobInfo.PaperSize like ?"
                     strSQL = strSQL & " OR JobInfo.PrinterName like ?"
                     strSQL = strSQL & " OR JobInfo.PortName like ?"
                     strSQL = strSQL & " OR JobInfo.Application like ?"
                     strSQL = strSQL & " OR JobInfo.OS like ?"
-                    strSQL = strSQL & " OR CAST(JobInfo.PagesCurrent AS CHAR(4)) like ?"
+                    strSQL = strSQL & " OR CAST(JobInfo.PagesCurrent AS CHAR(11)) like ?"
                     strSQL = strSQL & " OR JobInfo.ApproverName like ?"
                     strSQL = strSQL & " OR JobInfo.SoftwareVersion like ?"
                     strSQL = strSQL & " OR JobInfo.SettingVersion like ?"
@@ -637,6 +637,7 @@ Namespace DataAccess
                     Catch ex As Exception
                         ' LogError
                         EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, CStr(1), ex.Message.ToString, "GetJobInfoByAdmin_New()", EventLogEntryType.Error, 5002)
+                        Throw
                     Finally
                         System.Threading.Monitor.Exit(objSynchDB2)
                     End Try

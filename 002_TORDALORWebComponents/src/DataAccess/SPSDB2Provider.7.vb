@@ -141,7 +141,7 @@ Namespace DataAccess
                     strSQL = strSQL & " AND ("
 
                     ' data for JobInfo table
-                    strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(11)) like '%" & strSearchWords & "%'"
 
                     If Not (objSerialNoArray Is Nothing) Then
                         If (objSerialNoArray.Length > 0) Then
@@ -160,14 +160,14 @@ Namespace DataAccess
                     strSQL = strSQL & " OR JobInfo.EventTime like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.EndTime like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.DocumentName like '%" & strSearchWords & "%'"
-                    strSQL = strSQL & " OR CAST(JobInfo.Pages AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL = strSQL & " OR CAST(JobInfo.Pages AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.PaperName like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.PaperSize like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.PrinterName like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.PortName like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.Application like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.OS like '%" & strSearchWords & "%'"
-                    strSQL = strSQL & " OR CAST(JobInfo.PagesCurrent AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL = strSQL & " OR CAST(JobInfo.PagesCurrent AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.ApproverName like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.SoftwareVersion like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.SettingVersion like '%" & strSearchWords & "%'"
@@ -184,18 +184,17 @@ Namespace DataAccess
                 objOleDbConnection.Open()
                 objOleDbCmd.CommandTimeout = intCommandTimeout
 
-                tmpOleDbDataReader = objOleDbCmd.ExecuteReader
                 Try
+                    tmpOleDbDataReader = objOleDbCmd.ExecuteReader
                     If tmpOleDbDataReader.Read Then
                         lngResult = tmpOleDbDataReader("CountJobInfo")
                     End If
                 Catch ex As Exception
                     EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, ex.Message.ToString, "GetJobInfoByAdmin()", EventLogEntryType.Error, 5002)
                 Finally
+                    If Not tmpOleDbDataReader Is Nothing Then tmpOleDbDataReader.Close()
+                    objOleDbConnection.Close()
                 End Try
-
-                tmpOleDbDataReader.Close()
-                objOleDbConnection.Close()
 
 
                 objTraceManager.AddEndDateTime(Now)
@@ -326,7 +325,7 @@ Namespace DataAccess
                     strSQL = strSQL & " AND ("
 
                     ' data for JobInfo table
-                    strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(11)) like '%" & strSearchWords & "%'"
 
                     If Not (objSerialNoArray Is Nothing) Then
                         If (objSerialNoArray.Length > 0) Then
@@ -345,14 +344,14 @@ Namespace DataAccess
                     strSQL = strSQL & " OR JobInfo.EventTime like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.EndTime like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.DocumentName like '%" & strSearchWords & "%'"
-                    strSQL = strSQL & " OR CAST(JobInfo.Pages AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL = strSQL & " OR CAST(JobInfo.Pages AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.PaperName like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.PaperSize like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.PrinterName like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.PortName like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.Application like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.OS like '%" & strSearchWords & "%'"
-                    strSQL = strSQL & " OR CAST(JobInfo.PagesCurrent AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL = strSQL & " OR CAST(JobInfo.PagesCurrent AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.ApproverName like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.SoftwareVersion like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.SettingVersion like '%" & strSearchWords & "%'"
@@ -398,6 +397,7 @@ Namespace DataAccess
                     Try
                         objOleDbDtAdapter.Fill(objDataSet)
                     Catch ex As Exception
+                        Throw
                     Finally
                         Monitor.Exit(objSynchDB2)
                     End Try
@@ -529,7 +529,7 @@ Namespace DataAccess
                     strSQL = strSQL & " AND ("
 
                     ' data for JobInfo table
-                    strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(11)) like '%" & strSearchWords & "%'"
 
                     If Not (objSerialNoArray Is Nothing) Then
                         If (objSerialNoArray.Length > 0) Then
@@ -548,14 +548,14 @@ Namespace DataAccess
                     strSQL = strSQL & " OR JobInfo.EventTime like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.EndTime like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.DocumentName like '%" & strSearchWords & "%'"
-                    strSQL = strSQL & " OR CAST(JobInfo.Pages AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL = strSQL & " OR CAST(JobInfo.Pages AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.PaperName like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.PaperSize like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.PrinterName like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.PortName like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.Application like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.OS like '%" & strSearchWords & "%'"
-                    strSQL = strSQL & " OR CAST(JobInfo.PagesCurrent AS CHAR(4)) like '%" & strSearchWords & "%'"
+                    strSQL = strSQL & " OR CAST(JobInfo.PagesCurrent AS CHAR(11)) like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.ApproverName like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.SoftwareVersion like '%" & strSearchWords & "%'"
                     strSQL = strSQL & " OR JobInfo.SettingVersion like '%" & strSearchWords & "%'"
@@ -595,14 +595,15 @@ Namespace DataAccess
                 objTraceManager.AddVariable("strSQL", strSQL)
 
                 'Export the job info
-                If Not ExportToCSV_New(exportcolumnheadings, strFileName, strSQL, strCurSessionID) Then
+                Dim blnExported As Boolean = ExportToCSV_New(exportcolumnheadings, strFileName, strSQL, strCurSessionID)
+                If Not blnExported Then
                     objTraceManager.AddVariable("Error: ", "Error when export data to .CSV file.")
                 End If
 
                 objTraceManager.AddEndDateTime(Now)
                 objTraceManager.ExportMethodInfo()
 
-                Return True
+                Return blnExported
             Catch ex As Exception
                 objTraceManager.InException = True
                 strErrMsg = ex.ToString

@@ -29,6 +29,7 @@ Namespace DataAccess
             ' Taken before the Try so the Finally block can flush and close the response even when
             ' the query fails.
             Dim response As HttpResponse = System.Web.HttpContext.Current.Response
+            Dim objOleDBDataReader As OleDbDataReader = Nothing
             Try
                 Dim strHead As String
                 Dim strDetail As String
@@ -37,7 +38,6 @@ Namespace DataAccess
                 Dim strOneLine As String
                 Dim column_count As Integer
                 Dim objOleDBCommand As OleDbCommand
-                Dim objOleDBDataReader As OleDbDataReader
                 Dim fdt As FormatDateTime
                 Dim ds As DataSet
                 Dim strEventMessage As String
@@ -107,11 +107,11 @@ Namespace DataAccess
                 While objOleDBDataReader.Read()
                     ''Add Data
                     For column_count = 0 To objOleDBDataReader.FieldCount - 1
-                        ' Values for which IndexOf(",") > 0 are wrapped in double quotes. Columns
+                        ' Values for which IndexOf(",") >= 0 are wrapped in double quotes. Columns
                         ' 1, 2, 3, 9, 10, 15 and 16 get the same mapping in both branches. Columns
                         ' 12, 17, 22 to 24 and 30 are mapped only in the unquoted branch; in the
                         ' quoted branch they are written as read.
-                        If objOleDBDataReader(column_count).ToString.IndexOf(",") > 0 Then
+                        If objOleDBDataReader(column_count).ToString.IndexOf(",") >= 0 Then
                             Select Case column_count
                                 Case 1 'Replace Event message with EventMessageID
                                     ' The numeric event ID in column 1 is replaced with its
@@ -259,6 +259,8 @@ Namespace DataAccess
                 ' them, so a failure part-way leaves the client with the rows produced so far.
                 Return False
             Finally
+                ' The reader is closed on every path, so the session's connection stays usable.
+                If Not objOleDBDataReader Is Nothing Then objOleDBDataReader.Close()
                 ' The response is flushed and closed on every path, which ends it; the caller must
                 ' not write to it after this returns.
                 response.Flush()
@@ -355,7 +357,7 @@ Namespace DataAccess
                     Try
                         objOleDBCommand.ExecuteNonQuery()
                     Catch ex As Exception
-
+                        Throw
                     Finally
                         ' Exit sits in the Finally inside the If, so it runs only after a
                         ' successful TryEnter, and it still runs when ExecuteNonQuery throws.
@@ -422,7 +424,7 @@ Namespace DataAccess
                     Try
                         objOleDBCommand.ExecuteNonQuery()
                     Catch ex As Exception
-
+                        Throw
                     Finally
                         Monitor.Exit(objSynchDB2)
                     End Try
@@ -474,7 +476,7 @@ Namespace DataAccess
                     Try
                         objOleDBCommand.ExecuteNonQuery()
                     Catch ex As Exception
-
+                        Throw
                     Finally
                         Monitor.Exit(objSynchDB2)
                     End Try
@@ -570,6 +572,7 @@ Namespace DataAccess
                         Catch ex2 As Exception
 
                         End Try
+                        Throw
                     Finally
                         Monitor.Exit(objSynchDB2)
                     End Try

@@ -45,7 +45,7 @@ Namespace DataAccess
                         Try
                             DB2DataAdapter.Fill(dstCurSetting, "SysSetting")
                         Catch ex As Exception
-                            'Temporary foolproof
+                            Throw
                         Finally
                             ' Exit runs only on the path where TryEnter returned True. Calling it
                             ' without owning the lock throws SynchronizationLockException.
@@ -57,7 +57,7 @@ Namespace DataAccess
 
                     objTrace.AddEndDateTime(Now)
                     objTrace.ExportMethodInfo()
-                    ' A failure inside Fill is not rethrown, so the caller can get a DataSet
+                    ' A failure inside Fill is rethrown, so only a lock timeout gives a DataSet
                     ' without a SysSetting table. Callers must check for the table as well as for
                     ' Nothing.
                     Return dstCurSetting
@@ -109,7 +109,7 @@ Namespace DataAccess
                     Try
                         DB2Command.ExecuteNonQuery()
                     Catch ex As Exception
-                        'Temporary foolproof
+                        Throw
                     Finally
                         Monitor.Exit(objSynchDB2)
                     End Try
@@ -120,9 +120,9 @@ Namespace DataAccess
                 objTrace.AddEndDateTime(Now)
                 objTrace.ExportMethodInfo()
 
-                ' True is returned even when the lock timed out or ExecuteNonQuery raised inside
-                ' the inner Try. False comes only from errors outside that block, such as building
-                ' the command or getting the connection.
+                ' True is returned even when the lock timed out. An error in ExecuteNonQuery is
+                ' rethrown, and the Catch returns False, as for errors in building the command or
+                ' getting the connection.
                 Return True
             Catch ex As Exception
                 objTrace.InException = True
@@ -167,7 +167,7 @@ Namespace DataAccess
                     Try
                         DB2Command.ExecuteNonQuery()
                     Catch ex As Exception
-                        'Temporary foolproof
+                        Throw
                     Finally
                         Monitor.Exit(objSynchDB2)
                     End Try
@@ -217,7 +217,7 @@ Namespace DataAccess
                     Try
                         DB2Command.ExecuteNonQuery()
                     Catch ex As Exception
-                        'Temporary foolproof
+                        Throw
                     Finally
                         Monitor.Exit(objSynchDB2)
                     End Try
@@ -293,7 +293,7 @@ Namespace DataAccess
                     Try
                         DB2Command.ExecuteNonQuery()
                     Catch ex As Exception
-                        'Temporary foolproof
+                        Throw
                     Finally
                         Monitor.Exit(objSynchDB2)
                     End Try
@@ -385,7 +385,7 @@ Namespace DataAccess
                     Try
                         DB2DataAdapter.Fill(dsEvent, "EventMessage")
                     Catch ex As Exception
-                        'Temporary foolproof
+                        Throw
                     Finally
                         Monitor.Exit(objSynchDB2)
                     End Try
@@ -393,8 +393,8 @@ Namespace DataAccess
                     'The procedure is timeout
                 End If
 
-                ' This method keeps no trace. A failure inside Fill still returns the DataSet,
-                ' which may lack the EventMessage table.
+                ' This method keeps no trace. A failure inside Fill is rethrown, so the Catch
+                ' logs it and returns Nothing; after a lock timeout the DataSet lacks the table.
                 Return dsEvent
             Catch ex As Exception
                 EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "GetEventMessages()", EventLogEntryType.Error, 5002)

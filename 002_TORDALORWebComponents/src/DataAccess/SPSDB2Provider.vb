@@ -106,17 +106,19 @@ Partial Public Class SPSDB2Provider
             ' Takes the first empty slot without checking whether this session already owns one,
             ' so repeated calls claim extra slots. When every slot is taken, nothing is created
             ' and no error is raised.
-            intOLength = oledbConn.Length - 1
-            For i = 0 To intOLength
-                If oledbConn(i) Is Nothing Then
-                    oledbConn(i) = New OleDb.OleDbConnection(ConnString)
-                    strSessionID(i) = strCurrentSessionID
-                    obTraceDBProvider.AddVariable("Connection String", Replace(ConnString, "; Password=" & ReadConfigFile.DBPKeyValue, "; Password=*****"))
-                    obTraceDBProvider.AddVariable("Session ID", strCurrentSessionID)
-                    oledbConn(i).Open()
-                    Exit For
-                End If
-            Next
+            SyncLock objSynchDB2
+                intOLength = oledbConn.Length - 1
+                For i = 0 To intOLength
+                    If oledbConn(i) Is Nothing Then
+                        oledbConn(i) = New OleDb.OleDbConnection(ConnString)
+                        strSessionID(i) = strCurrentSessionID
+                        obTraceDBProvider.AddVariable("Connection String", Replace(ConnString, "; Password=" & ReadConfigFile.DBPKeyValue, "; Password=*****"))
+                        obTraceDBProvider.AddVariable("Session ID", strCurrentSessionID)
+                        oledbConn(i).Open()
+                        Exit For
+                    End If
+                Next
+            End SyncLock
             If TraceLog.intLevel = 3 Then
                 obTraceDBProvider.AddEndDateTime(Now)
                 obTraceDBProvider.ExportMethodInfo()
@@ -162,28 +164,32 @@ Partial Public Class SPSDB2Provider
                 End If
             Next
 
-            intOLength = oledbConn.Length - 1
-            For i = 0 To intOLength
-                If oledbConn(i) Is Nothing Then
+            ' The free slot is claimed under the shared lock, so two sessions never take the same
+            ' one.
+            SyncLock objSynchDB2
+                intOLength = oledbConn.Length - 1
+                For i = 0 To intOLength
+                    If oledbConn(i) Is Nothing Then
 
-                    ' The slot is claimed before Open. If Open fails, the slot keeps this session
-                    ' ID with a closed connection, and the next call for the session reopens it
-                    ' through the first loop.
-                    oledbConn(i) = New OleDb.OleDbConnection(ConnString)
-                    strSessionID(i) = strCurrentSessionID
-                    If TraceLog.intLevel = 3 Then
-                        obTraceDBProvider.AddStartDateTime(Now)
-                        obTraceDBProvider.InException = False
-                        obTraceDBProvider.AddMethodName("SPSDB2Provider-GetConnection()")
-                        obTraceDBProvider.AddVariable("Connection String", Replace(ConnString, "; Password=" & ReadConfigFile.DBPKeyValue, "; Password=*****"))
-                        obTraceDBProvider.AddVariable("Session ID", strCurrentSessionID)
-                        obTraceDBProvider.AddEndDateTime(Now)
-                        obTraceDBProvider.ExportMethodInfo()
+                        ' The slot is claimed before Open. If Open fails, the slot keeps this
+                        ' session ID with a closed connection, and the next call for the session
+                        ' reopens it through the first loop.
+                        oledbConn(i) = New OleDb.OleDbConnection(ConnString)
+                        strSessionID(i) = strCurrentSessionID
+                        If TraceLog.intLevel = 3 Then
+                            obTraceDBProvider.AddStartDateTime(Now)
+                            obTraceDBProvider.InException = False
+                            obTraceDBProvider.AddMethodName("SPSDB2Provider-GetConnection()")
+                            obTraceDBProvider.AddVariable("Connection String", Replace(ConnString, "; Password=" & ReadConfigFile.DBPKeyValue, "; Password=*****"))
+                            obTraceDBProvider.AddVariable("Session ID", strCurrentSessionID)
+                            obTraceDBProvider.AddEndDateTime(Now)
+                            obTraceDBProvider.ExportMethodInfo()
+                        End If
+                        oledbConn(i).Open()
+                        Return oledbConn(i)
                     End If
-                    oledbConn(i).Open()
-                    Return oledbConn(i)
-                End If
-            Next
+                Next
+            End SyncLock
         Catch exp As Exception
             EventLogOperator.WriteEntry(My.Resources.EventLogMessage5001, CStr(1), "DB's IP address: " & ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". Password: *****", "GetConnection()", EventLogEntryType.Error, 5001)
             If TraceLog.intLevel = 3 Then
@@ -204,20 +210,23 @@ Partial Public Class SPSDB2Provider
             Dim i As Integer
             ' Only the first slot holding this session ID is released, and then the method
             ' returns.
-            For i = 0 To strSessionID.Length - 1
-                If strSessionID(i) = strCurrentSessionID Then
-                    oledbConn(i) = Nothing
-                    strSessionID(i) = Nothing
-                    If TraceLog.intLevel = 3 Then
-                        obTraceDBProvider.AddStartDateTime(Now)
-                        obTraceDBProvider.AddMethodName("CloseConnection()")
-                        obTraceDBProvider.AddVariable("Session ID", strCurrentSessionID)
-                        obTraceDBProvider.AddEndDateTime(Now)
-                        obTraceDBProvider.ExportMethodInfo()
+            SyncLock objSynchDB2
+                For i = 0 To strSessionID.Length - 1
+                    If strSessionID(i) = strCurrentSessionID Then
+                        oledbConn(i).Close()
+                        oledbConn(i) = Nothing
+                        strSessionID(i) = Nothing
+                        If TraceLog.intLevel = 3 Then
+                            obTraceDBProvider.AddStartDateTime(Now)
+                            obTraceDBProvider.AddMethodName("CloseConnection()")
+                            obTraceDBProvider.AddVariable("Session ID", strCurrentSessionID)
+                            obTraceDBProvider.AddEndDateTime(Now)
+                            obTraceDBProvider.ExportMethodInfo()
+                        End If
+                        Return
                     End If
-                    Return
-                End If
-            Next
+                Next
+            End SyncLock
             obTraceDBProvider.AddEndDateTime(Now)
             obTraceDBProvider.ExportMethodInfo()
         Catch ex As Exception
@@ -313,8 +322,8 @@ Partial Public Class SPSDB2Provider
             strSQL = "SELECT * FROM Users WHERE SerialNo = ?"
             objTraceUM.AddVariable("strSQL", strSQL)
             Dim objAzDS As New DataSet
-            ' If GetConnection returns Nothing, the adapter has no connection. Fill then throws
-            ' inside the inner Try, and an empty DataSet is returned.
+            ' If GetConnection returns Nothing, the adapter has no connection. Fill then throws,
+            ' and the Catch below logs it and returns Nothing.
             Dim objAzDA As New OleDb.OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
             objAzDA.SelectCommand.Parameters.AddWithValue("SerialNo", If(strSerialNo, ""))
 
@@ -323,6 +332,7 @@ Partial Public Class SPSDB2Provider
                 Try
                     objAzDA.Fill(objAzDS, "Users")
                 Catch Exp As Exception
+                    Throw
                 Finally
                     Monitor.Exit(objSynchDB2)
                 End Try
@@ -372,6 +382,7 @@ Partial Public Class SPSDB2Provider
                 Try
                     objAzDA.Fill(objAzDS, "Users")
                 Catch Exp As Exception
+                    Throw
                 Finally
                     Monitor.Exit(objSynchDB2)
                 End Try
@@ -524,9 +535,10 @@ Partial Public Class SPSDB2Provider
             blnEnteredOK = Monitor.TryEnter(objSynchDB2, TimeOutSyn)
             If blnEnteredOK Then
                 Try
-                    ' A failed Fill is caught, and the DataSet is returned anyway.
+                    ' A failed Fill is rethrown to the Catch below.
                     objAzDA.Fill(objAzDS, "Users")
                 Catch Exp As Exception
+                    Throw
                 Finally
                     Monitor.Exit(objSynchDB2)
                 End Try

@@ -38,7 +38,7 @@ Public Class ExportCSV
         Dim column As Integer
         Dim check As Boolean = True
 
-        ' Any exception, including a missing table or a bad event ID, is swallowed. The function
+        ' Any exception, including a missing table or a bad event ID, is traced. The function
         ' then returns False, and output already sent stays sent.
         Try
 
@@ -106,7 +106,7 @@ Public Class ExportCSV
                         ' A value containing a comma is wrapped in double quotes so it stays one
                         ' field. This branch has no cases for columns 12, 17, 22–24 and 30, so
                         ' those values are written as they are, inside quotes.
-                        If rowValues(column).ToString().IndexOf(",") > 0 Then '-- row value contain ","
+                        If rowValues(column).ToString().IndexOf(",") >= 0 Then '-- row value contain ","
                             Select Case column
                                 Case 1 '-- EventID => EventMessage
                                     ' Column 1 must parse as Integer. Otherwise the export stops
@@ -249,6 +249,10 @@ Public Class ExportCSV
             ' True only when at least one row was written.
             Return check
         Catch ex As Exception
+            objTraceOperator.InException = True
+            objTraceOperator.AddVariable("Error Message", ex.ToString)
+            objTraceOperator.AddEndDateTime(Now)
+            objTraceOperator.ExportMethodInfo()
         End Try
     End Function
 

@@ -119,12 +119,12 @@ Public Class FormatDateTime
                 ' Month and day are zero-padded here, unlike in FormatDateStr2.
                 FormatDateStr = strYY & "年" & strMM & "月" & strDD & "日"
             Else
-                ' Input that is not a date returns today in the slash form of FormatDate, and a
-                ' failure returns the slash constant, not the 年月日 form.
-                FormatDateStr = FormatDate(CStr(Now()))
+                ' Input that is not a date returns today, and a failure a fixed date, both in the
+                ' 年月日 form.
+                FormatDateStr = FormatDateStr(CStr(Now()))
             End If
         Catch exp As System.Exception
-            FormatDateStr = "2007/01/01"
+            FormatDateStr = "2007年01月01日"
         End Try
 
     End Function
@@ -206,7 +206,7 @@ Public Class FormatDateTime
 
 
         Catch objExp As System.Exception
-            DateUpDown = ConvertStr(DateUpDown(CStr(Now()), intUD))
+            DateUpDown = ConvertStr(CStr(Now()))
         End Try
     End Function
 

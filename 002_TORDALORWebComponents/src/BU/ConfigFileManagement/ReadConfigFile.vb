@@ -110,11 +110,10 @@ Public Class ReadConfigFile
                     If Not (strArrayLines(intCount).StartsWith(chrComment)) Then
                         ' This line is Not a comment line, Then we should read it
 
-                        Dim strArrayString() As String = Split(strArrayLines(intCount), chrEqualSign, -1, CompareMethod.Text)
-                        ' Split with limit -1 returns every part, so a line must hold exactly one
-                        ' separator. A value that itself contains the separator, such as a
-                        ' password, yields three or more parts. The whole line is then ignored and
-                        ' that key keeps its previous value.
+                        Dim strArrayString() As String = Split(strArrayLines(intCount), chrEqualSign, 2, CompareMethod.Text)
+                        ' Split with limit 2 cuts at the first separator only, so a value that
+                        ' itself contains the separator, such as a password, is kept whole. A line
+                        ' with no separator is ignored and that key keeps its previous value.
                         If Not (strArrayString.Length <> 2) Then
                             Dim strKeyName As String = strArrayString(0).TrimStart.TrimEnd
                             Dim strKeyValue As String = strArrayString(1).TrimStart.TrimEnd

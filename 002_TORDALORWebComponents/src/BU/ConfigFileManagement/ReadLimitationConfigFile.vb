@@ -106,8 +106,8 @@ Public Class ReadLimitationConfigFile
                     If Not (strArrayLines(intCount).StartsWith(chrComment)) Then
                         ' This line is Not a comment line, Then we should read it
 
-                        Dim strArrayString() As String = Split(strArrayLines(intCount), chrEqualSign, -1, CompareMethod.Text)
-                        ' A line must hold exactly one separator; otherwise it is ignored.
+                        Dim strArrayString() As String = Split(strArrayLines(intCount), chrEqualSign, 2, CompareMethod.Text)
+                        ' The line is cut at its first separator; a line with none is ignored.
                         If Not (strArrayString.Length <> 2) Then
                             Dim strKeyName As String = strArrayString(0).TrimStart.TrimEnd
                             Dim strKeyValue As String = strArrayString(1).TrimStart.TrimEnd

@@ -5,14 +5,14 @@ Imports TORDALOR.Web.Components.DataAccess
 Namespace BU.JobManagement
 
     ''' <summary>
-    ''' Every method is Shared and reports failures through the shared m_strErr field, so callers
-    ''' read GetError from any instance to see the last message written by any call.
+    ''' Every method is Shared and reports failures through the m_strErr field, kept per thread, so
+    ''' callers read GetError from any instance to see the last message written on their thread.
     ''' </summary>
     Public Class JobOperator
 
         ''' <summary>
-        ''' Reads and writes the Shared field, so setting it on one instance changes what every
-        ''' instance returns.
+        ''' Reads and writes the per-thread field, so setting it on one instance changes what every
+        ''' instance returns on that thread.
         ''' </summary>
         Public Property GetError As String
             Get
@@ -27,12 +27,11 @@ Namespace BU.JobManagement
         ''' Holds only the most recent message. Calls that succeed without assigning it leave the
         ''' earlier text in place.
         ''' </summary>
-        Private Shared m_strErr As String
+        <ThreadStatic()> Private Shared m_strErr As String
 
         ''' <summary>
-        ''' Never returns Nothing. If the lookup or any column copy throws, the JobInfo comes back
-        ''' with the fields copied up to that point and defaults after it, and the provider's
-        ''' message goes into m_strErr.
+        ''' If the lookup or any column copy throws, this returns Nothing, and the provider's
+        ''' message and the exception's go into m_strErr.
         ''' </summary>
         Public Shared Function GetJobInfoByID(ByVal intJobID As Integer, ByVal strCurSessionID As String) As JobInfo
             Dim objJobInfo As New JobInfo
@@ -79,7 +78,8 @@ Namespace BU.JobManagement
                 objJobInfo.LocalLog = row("LocalLog")
                 objJobInfo.Description = row("Description")
             Catch ex As Exception
-                m_strErr = "Error!!!! from Operator... " & objSPSDB2Provider.GetErrMsg
+                m_strErr = "Error!!!! from Operator... " & objSPSDB2Provider.GetErrMsg & ex.Message
+                Return Nothing
             End Try
             Return objJobInfo
         End Function
@@ -133,7 +133,8 @@ Namespace BU.JobManagement
                     m_strErr = "Successful!"
                 End If
             Catch ex As Exception
-                m_strErr = "Error!!!! from Operator... " & objSPSDB2Provider.GetErrMsg
+                m_strErr = "Error!!!! from Operator... " & objSPSDB2Provider.GetErrMsg & ex.Message
+                Return Nothing
             End Try
             Return objJobInfo
         End Function

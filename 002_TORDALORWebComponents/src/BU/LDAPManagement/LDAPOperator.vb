@@ -33,6 +33,7 @@ Namespace BU.LDAPManagement
                             networkCredential = New NetworkCredential()
                         End If
                         ldapConnection = New LdapConnection(ldapDirectoryIdentifier, networkCredential, AuthType.Basic)
+                        ldapConnection.SessionOptions.SecureSocketLayer = True
                         'Auth.Type: Negotiate
                     Case 2
                         If flag = 0 Then
@@ -40,9 +41,8 @@ Namespace BU.LDAPManagement
                         Else
                             networkCredential = New NetworkCredential()
                         End If
-                        networkCredential = New NetworkCredential(strUserName, strPassword)
                         ' This constructor uses the library's default Negotiate authentication.
-                        ' SSL is switched on only for types 2 and 3.
+                        ' SSL is switched on for types 1, 2 and 3.
                         ldapConnection = New LdapConnection(ldapDirectoryIdentifier, networkCredential)
                         ldapConnection.SessionOptions.SecureSocketLayer = True
                         'Auth.Type: NTlmAuth

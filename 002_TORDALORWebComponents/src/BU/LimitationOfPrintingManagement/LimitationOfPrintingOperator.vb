@@ -135,7 +135,7 @@ Namespace BU.LimitationOfPrintingManagement
                 objTraceOperator.InException = False
 
                 Dim strDayOfNewDate As String
-                If strResetDate1.Length = 1 Then
+                If Len(strResetDate1) <= 1 Then
                     strDayOfNewDate = strResetDate1
                 Else
                     strDayOfNewDate = strResetDate1.Substring(strResetDate1.Length - 2, 2)
@@ -218,7 +218,8 @@ Namespace BU.LimitationOfPrintingManagement
 
         ''' <summary>
         ''' Milliseconds until the next reset, capped at Integer.MaxValue, which is 2,147,483,647 ms
-        ''' or about 24.8 days. The result is negative once the reset time has passed. Missing
+        ''' or about 24.8 days, and at Integer.MinValue. The result is negative once the reset time
+        ''' has passed. Missing
         ''' settings or any exception give the default 0.
         ''' </summary>
         Public Shared Function GetResetTimeInterval(ByVal strCurSessionID As String) As Integer
@@ -238,6 +239,8 @@ Namespace BU.LimitationOfPrintingManagement
                     Dim objTimeInterval As TimeSpan = Date.Parse(strNewDateTime).Subtract(Now)
                     If objTimeInterval.TotalMilliseconds > Integer.MaxValue Then
                         Return Integer.MaxValue
+                    ElseIf objTimeInterval.TotalMilliseconds < Integer.MinValue Then
+                        Return Integer.MinValue
                     Else
                         Return objTimeInterval.TotalMilliseconds
                     End If

@@ -109,9 +109,10 @@ Namespace BU.TraceManagement
                     EventLogOperator.WriteEntry(My.Resources.EventLogMessage5003, 3, "File Name: " & strFileName, "WriteTextFile()", EventLogEntryType.Error, 5003)
                 End If
                 If (objFileStream.CanRead And objFileStream.CanWrite) Then
-                    'Going to the end of record
+                    'Going to the end of record before the writer is made, so it adds no byte order
+                    'mark to a file that already has text.
+                    objFileStream.Seek(0, SeekOrigin.End)
                     objStreamWriter = New StreamWriter(objFileStream, objEncoding)
-                    objStreamWriter.BaseStream.Seek(0, SeekOrigin.End)
 
                     strTemplate = strTemplate & "Begin Method " & vbCrLf
                     strTemplate = strTemplate & "Date Time" & ": " & objFormatDateTime.ConvertStr(dtmStartDateTime.ToString) & vbCrLf

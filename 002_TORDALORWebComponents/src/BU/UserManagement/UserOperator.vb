@@ -8,11 +8,11 @@ Namespace BU.UserManagement
     Public Class UserOperator
 
         ''' <summary>
-        ''' This field is Shared, so one message serves every caller and every instance, and
-        ''' GetError reads and writes it. Apart from that setter, only GetGroupCodes clears it, so
+        ''' This field is Shared and kept per thread, so one message serves every caller and every
+        ''' instance on a request's thread, and GetError reads and writes it. Apart from that setter, only GetGroupCodes clears it, so
         ''' an older message can remain after later successful calls.
         ''' </summary>
-        Private Shared m_strErr As String
+        <ThreadStatic()> Private Shared m_strErr As String
 
         Public Property GetError() As String
             Get
@@ -101,9 +101,9 @@ Namespace BU.UserManagement
         '│Create Date:  2005/05/18            │
         '└──────────────────────────────────┘
         Public Shared Function GetUserInfoBySerialNo(ByVal strSerialNo As String, ByVal strCurSessionID As String) As UserInfo
-            ' This always returns a UserInfo, never Nothing. With no matching row, or after an
-            ' exception, its fields keep the UserInfo defaults or the values set before the
-            ' failure. UpdateUserPagesCurrent and UpdateUserPagesPrinted rely on this.
+            ' With no matching row, the UserInfo keeps its defaults. With no DataSet or after an
+            ' exception this returns Nothing, so UpdateUserPagesCurrent and UpdateUserPagesPrinted
+            ' fail instead of writing a count built on the defaults.
             Dim objDS As DataSet
             Dim objUserInfo As New UserInfo
             Dim objUserRow As DataRow
@@ -141,9 +141,12 @@ Namespace BU.UserManagement
                             objUserInfo.Email = objUserRow("Email")
                         End If
                     End If
+                Else
+                    Return Nothing
                 End If
             Catch ex As Exception
                 m_strErr = "Error!!!! from Operator... " & SPSDB.GetErrMsg
+                Return Nothing
             End Try
             Return objUserInfo
         End Function

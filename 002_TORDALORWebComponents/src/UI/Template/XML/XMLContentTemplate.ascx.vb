@@ -7,7 +7,8 @@ Imports System.Collections
 Namespace UI.Template.XML
 
 ''' <summary>
-''' Shared list of page templates, so all requests read and refill the same one.
+''' Shared list of page templates, so all requests read and refill the same one, one request at a
+''' time.
 ''' </summary>
 Public Class ContentTemplate
     Public Const TemplateFile As String = "~/GlobalResources/TemplateModules.xml"
@@ -19,13 +20,15 @@ Public Class ContentTemplate
     ''' </summary>
     Public Shared Function GetTemplateByID(ByVal nID As Integer) As TemplateInfo
         Dim objTemplate As New TemplateInfo
-        If LoadXMLTemplateFile() Then
-            For Each objTemplate In m_arrList
-                If objTemplate.PageID = nID Then
-                    Return objTemplate
-                End If
-            Next
-        End If
+        SyncLock m_arrList
+            If LoadXMLTemplateFile() Then
+                For Each objTemplate In m_arrList
+                    If objTemplate.PageID = nID Then
+                        Return objTemplate
+                    End If
+                Next
+            End If
+        End SyncLock
         objTemplate.PageID = 0
         objTemplate.PageName = "blank"
         objTemplate.ContentModule = "~/UI/PageModules/Common/blank.ascx"
@@ -35,13 +38,15 @@ Public Class ContentTemplate
     'do not delete
     Public Shared Function GetTemplateByName(ByVal strName As String) As TemplateInfo
         Dim objTemplate As New TemplateInfo
-        If LoadXMLTemplateFile() Then
-            For Each objTemplate In m_arrList
-                If objTemplate.PageName = strName Then
-                    Return objTemplate
-                End If
-            Next
-        End If
+        SyncLock m_arrList
+            If LoadXMLTemplateFile() Then
+                For Each objTemplate In m_arrList
+                    If objTemplate.PageName = strName Then
+                        Return objTemplate
+                    End If
+                Next
+            End If
+        End SyncLock
         objTemplate.PageID = 0
         objTemplate.PageName = "blank"
         objTemplate.ContentModule = "~/UI/PageModules/Common/blank.ascx"
