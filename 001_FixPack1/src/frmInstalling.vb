@@ -97,24 +97,19 @@ Public Class frmInstalling
                     Me.Refresh()
                     Me.Cursor = Cursors.WaitCursor
 
-                    '//Check if install file is success or not.
-                    If Not objInstaller.SuccessInstall Or Not objInstaller.SuccessCopyAndRename Then
-                        tmrRefreshForm.Enabled = False
-                        MessageBox.Show("ファイルをコピーできません。", "ISec サーバー セットアップ・ウィザード", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        tmrRefreshForm.Enabled = True
-                        Common.SubMain.mstrFlagFrm = "InstallFail"
-                        Me.Close()
-                        Exit Sub
-                    End If
-
                 Catch ex As Exception
+                    objInstaller.SuccessInstall = False
+                End Try
+
+                '//Check if install file is success or not.
+                If Not objInstaller.SuccessInstall Or Not objInstaller.SuccessCopyAndRename Then
                     tmrRefreshForm.Enabled = False
                     MessageBox.Show("ファイルをコピーできません。", "ISec サーバー セットアップ・ウィザード", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     tmrRefreshForm.Enabled = True
                     Common.SubMain.mstrFlagFrm = "InstallFail"
                     Me.Close()
                     Exit Sub
-                End Try
+                End If
 
                 Me.prgInstalling.Value = 40
                 Me.Refresh()

@@ -251,7 +251,6 @@ Namespace DataAccess
                     strOneLine = ""
                 End While
 
-                objOleDBDataReader.Close()
                 Return True
 
             Catch ex As Exception
