@@ -23,21 +23,21 @@ Public Class frmErrorFixPack1_3
         End Select
     End Sub
 
-    Private Sub frmInstallFail_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    Private Sub frmErrorFixPack1_3_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
         Refresh()
     End Sub
 
     ''' <summary>
     ''' This also runs when closing from the title bar, so every way out sets the flag.
     ''' </summary>
-    Private Sub frmInstallFail_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub frmErrorFixPack1_3_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         Common.SubMain.mblnClosing = True
     End Sub
 
     ''' <summary>
     ''' The saved position takes effect because StartPosition is Manual.
     ''' </summary>
-    Private Sub frmInstallFail_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmErrorFixPack1_3_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Text = "ISec サーバー " & Common.SubMain.strName & " セットアップ・ウィザード"
         Location = New Point(Common.SubMain.mintXLocation, Common.SubMain.mintYLocation)

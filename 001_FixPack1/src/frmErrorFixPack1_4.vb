@@ -23,14 +23,14 @@ Public Class frmErrorFixPack1_4
         End Select
     End Sub
 
-    Private Sub frmInstallFail_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    Private Sub frmErrorFixPack1_4_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
         Refresh()
     End Sub
 
     ''' <summary>
     ''' This also runs when closing from the title bar, so every way out sets the flag.
     ''' </summary>
-    Private Sub frmInstallFail_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub frmErrorFixPack1_4_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         Common.SubMain.mblnClosing = True
     End Sub
 
@@ -38,7 +38,7 @@ Public Class frmErrorFixPack1_4
     ''' Both labels are empty in the designer, so their text is built here from strName. The saved
     ''' position takes effect because StartPosition is Manual.
     ''' </summary>
-    Private Sub frmInstallFail_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmErrorFixPack1_4_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         lblText1.Text = "既に ISec サーバー " & Common.SubMain.strName & " がコンピューターにインストールされています。"
         lblHeader.Text = "  ISec サーバー " & Common.SubMain.strName & " がインストール済みです"

@@ -34,11 +34,11 @@ Public Class frmFinish
     ''' F and Esc close without writing the event-log entry; UCase makes f match too.
     ''' </summary>
     Private Sub btnFinish_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles btnFinish.KeyPress
-        Dim intKey As Char
-        intKey = UCase(e.KeyChar)
-        If intKey = "F" Then '完了
+        Dim chrKey As Char
+        chrKey = UCase(e.KeyChar)
+        If chrKey = "F" Then '完了
             Me.Close()
-        ElseIf intKey = ChrW(Keys.Escape) Then '中止
+        ElseIf chrKey = ChrW(Keys.Escape) Then '中止
             Me.Close()
         End If
     End Sub

@@ -7,14 +7,14 @@ Public Class frmInstallFail
     End Sub
 
     Private Sub btnFinish_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles btnFinish.KeyPress
-        Dim intKey As Char
+        Dim chrKey As Char
         ' Set before the key test, so any key press marks the wizard as closing, not only F or
         ' Esc.
         Common.SubMain.mblnClosing = True
-        intKey = UCase(e.KeyChar)
-        If intKey = "F" Then '完了
+        chrKey = UCase(e.KeyChar)
+        If chrKey = "F" Then '完了
             Me.Close()
-        ElseIf intKey = ChrW(Keys.Escape) Then '中止
+        ElseIf chrKey = ChrW(Keys.Escape) Then '中止
             Me.Close()
         End If
     End Sub

@@ -1,7 +1,7 @@
 Public Class frmInstalling
 
 
-    Private objInstall As New Common.FixProcess()
+    Private objFix As New Common.FixProcess()
 
     Protected Overrides ReadOnly Property CreateParams() As System.Windows.Forms.CreateParams
         Get
@@ -26,17 +26,17 @@ Public Class frmInstalling
         Dim ssw As System.IO.StreamWriter
         Dim ssr As System.IO.StreamReader
 
-        Dim KK As Integer
+        Dim intLine As Integer
 
-        Dim otherData() As String = Nothing
-        Dim allData As String = ""
+        Dim arrConfigLines() As String = Nothing
+        Dim strConfigText As String = ""
 
-        Dim trctraspta As ISecTrace.TraceOperator
-        trctraspta = New ISecTrace.TraceOperator
-        trctraspta.AddMethodName("frmInstalling - InstallProcessing()")
-        trctraspta.InException = False
-        trctraspta.AddVariable("strPath", Common.SubMain.strPath)
-        trctraspta.ExportMethodInfo()
+        Dim objTrace As ISecTrace.TraceOperator
+        objTrace = New ISecTrace.TraceOperator
+        objTrace.AddMethodName("frmInstalling - InstallProcessing()")
+        objTrace.InException = False
+        objTrace.AddVariable("strPath", Common.SubMain.strPath)
+        objTrace.ExportMethodInfo()
 
         Dim objInstaller As Common.Installer
 
@@ -56,19 +56,19 @@ Public Class frmInstalling
         Try '//Trap all exceptions during the install process.
 
             '//Stop IIS before installing.
-            If objInstall.StopIIS() Then
+            If objFix.StopIIS() Then
                 prgInstalling.Value = 7
                 Me.Refresh()
                 Me.Cursor = Cursors.WaitCursor
 
                 '//Read old value from config file.
                 Try
-                    ' The old lines are kept in otherData because the file is deleted and rebuilt
-                    ' from them further down.
+                    ' The old lines are kept in arrConfigLines because the new file is rebuilt from
+                    ' them further down.
                     ssr = System.IO.File.OpenText(Common.SubMain.strPath + "\" + Common.SubMain.mstrConfigFileName)
-                    allData = ssr.ReadToEnd()
+                    strConfigText = ssr.ReadToEnd()
                     ssr.Close()
-                    otherData = Split(allData, vbCrLf)
+                    arrConfigLines = Split(strConfigText, vbCrLf)
                 Catch errOldValue As Exception
                     ' Ticks of tmrRefreshForm can fire during the modal message box and call
                     ' Activate, so the timer is off while the box is open.
@@ -90,9 +90,9 @@ Public Class frmInstalling
 
                 Try
                     '//Call install file.
-                    objInstall.CopySourceFiles(objInstaller, Common.SubMain.strEx)
+                    objFix.CopySourceFiles(objInstaller, Common.SubMain.strEx)
                     '//Copy FixPack folder (the one holding the isec folder) to ISec server path.
-                    objInstall.CopyFixPackFiles(objInstaller, System.IO.Path.GetDirectoryName(objInstaller.SourcePath), objInstaller.DestinationPath)
+                    objFix.CopyFixPackFiles(objInstaller, System.IO.Path.GetDirectoryName(objInstaller.SourcePath), objInstaller.DestinationPath)
                     Me.prgInstalling.Value = 25
                     Me.Refresh()
                     Me.Cursor = Cursors.WaitCursor
@@ -133,14 +133,14 @@ Public Class frmInstalling
                     Me.Refresh()
                     Me.Cursor = Cursors.WaitCursor
                     '//Write the old data back, replacing the Version value.
-                    For KK = 0 To (otherData.Length - 1)
+                    For intLine = 0 To (arrConfigLines.Length - 1)
                         ' Any trimmed line holding both "Version" and "=" is replaced whole, e.g.
                         ' "  Version = 1.0" becomes "Version=" plus UpdateVerValue; other lines
                         ' are written back unchanged.
-                        If InStr(otherData(KK).ToString.Trim, "Version") > 0 And InStr(otherData(KK).ToString.Trim, "=") > 0 Then
-                            otherData(KK) = "Version=" + Common.SubMain.UpdateVerValue
+                        If InStr(arrConfigLines(intLine).ToString.Trim, "Version") > 0 And InStr(arrConfigLines(intLine).ToString.Trim, "=") > 0 Then
+                            arrConfigLines(intLine) = "Version=" + Common.SubMain.UpdateVerValue
                         End If
-                        ssw.WriteLine(otherData(KK))
+                        ssw.WriteLine(arrConfigLines(intLine))
                     Next
                     ssw.Close()
                     System.IO.File.Replace(Common.SubMain.strPath + "\" + Common.SubMain.mstrConfigFileName + ".new", Common.SubMain.strPath + "\" + Common.SubMain.mstrConfigFileName, Nothing)
@@ -162,7 +162,7 @@ Public Class frmInstalling
                 Me.Cursor = Cursors.WaitCursor
 
                 '//Start IIS after installing.
-                If objInstall.StartIIS() Then
+                If objFix.StartIIS() Then
                     Me.prgInstalling.Value = 100
                     Me.Refresh()
                     Me.Cursor = Cursors.WaitCursor
@@ -185,8 +185,8 @@ Public Class frmInstalling
                 Me.Close()
             End If
             ' The trace is exported a second time when the steps end without an exception.
-            trctraspta.ExportMethodInfo()
-        Catch Errx As Exception
+            objTrace.ExportMethodInfo()
+        Catch ex As Exception
             Common.SubMain.mintXLocation = Me.Location.X
             Common.SubMain.mintYLocation = Me.Location.Y
             ' Any exception not caught by an inner block sets "Installed". No screen has that name,
@@ -195,18 +195,18 @@ Public Class frmInstalling
             Me.Close()
 
             '//Write trace.
-            trctraspta.InException = True
-            trctraspta.AddVariable("Error Message", Errx.Message)
-            trctraspta.ExportMethodInfo()
+            objTrace.InException = True
+            objTrace.AddVariable("Error Message", ex.Message)
+            objTrace.ExportMethodInfo()
 
             ' CStr of the enum stores its numeric value as text, "1" for Error.
             ISecEvent.EventLogInfo.Code = CStr(EventLogEntryType.Error)
             ISecEvent.EventLogInfo.FunctionName = "InstallProcessing()"
             ISecEvent.EventLogInfo.ID = 6001
-            ISecEvent.EventLogInfo.Info = "Something is wrong" + Errx.Message
+            ISecEvent.EventLogInfo.Info = "Something is wrong" + ex.Message
             ISecEvent.EventLogInfo.Message = "ISec サーバーのインストールに失敗しました。"
-            Dim writelog As New ISecEvent.EventLogOperator
-            writelog.WriteInformation()
+            Dim objEvent As New ISecEvent.EventLogOperator
+            objEvent.WriteInformation()
         End Try
 
     End Sub

@@ -39,14 +39,14 @@ Public Class frmReview
         Me.Text = "ISec サーバー " & strName & " セットアップ・ウィザード"
 
         Try
-            Dim TraceInfo As New ISecTrace.TraceOperator()
-            TraceInfo.AddMethodName("frmReview - frmReview_Load()")
-            TraceInfo.InException = False
-            TraceInfo.AddVariable("strPath", strPath)
-            TraceInfo.AddVariable("intPort", intPort)
-            TraceInfo.AddVariable("strUserName", strUserName)
-            TraceInfo.AddVariable("strPassword", "********")
-            TraceInfo.ExportMethodInfo()
+            Dim objTrace As New ISecTrace.TraceOperator()
+            objTrace.AddMethodName("frmReview - frmReview_Load()")
+            objTrace.InException = False
+            objTrace.AddVariable("strPath", strPath)
+            objTrace.AddVariable("intPort", intPort)
+            objTrace.AddVariable("strUserName", strUserName)
+            objTrace.AddVariable("strPassword", "********")
+            objTrace.ExportMethodInfo()
             ' Reparenting lets the transparent heading labels show the header image; the header
             ' sits at 0,0, so their coordinates stay the same.
             Me.lblH1.Parent = Me.lblHeader
@@ -66,8 +66,8 @@ Public Class frmReview
             ISecEvent.EventLogInfo.ID = 6001
             ISecEvent.EventLogInfo.Info = "Something is wrong" & ex.Message
             ISecEvent.EventLogInfo.Message = "ISec サーバーのインストールに失敗しました。"
-            Dim EventLogControl As New ISecEvent.EventLogOperator()
-            EventLogControl.WriteInformation()
+            Dim objEventLog As New ISecEvent.EventLogOperator()
+            objEventLog.WriteInformation()
         End Try
     End Sub
     Private Sub frmReview_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing

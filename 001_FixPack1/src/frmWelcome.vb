@@ -132,8 +132,8 @@ Public Class frmWelcome
             ' Reached after any of the three branches above, since those Close calls are not
             ' followed by Exit Sub.
             ISecTrace.TraceLog.Initial()
-            Dim TraceMethod As New ISecTrace.TraceOperator
-            With TraceMethod
+            Dim objTrace As New ISecTrace.TraceOperator
+            With objTrace
                 .AddMethodName("frmWelcome - NextProcess()")
                 .InException = False
                 .AddVariable("strPath", SubMain.strPath)
@@ -141,10 +141,10 @@ Public Class frmWelcome
             End With         '--- For Trace
 
         Catch ex As Exception
-            Dim TraceMe As New ISecTrace.TraceOperator
-            TraceMe.InException = True
-            TraceMe.AddVariable("Error Message", ex.Message)
-            TraceMe.ExportMethodInfo()
+            Dim objTrace As New ISecTrace.TraceOperator
+            objTrace.InException = True
+            objTrace.AddVariable("Error Message", ex.Message)
+            objTrace.ExportMethodInfo()
 
             ISecEvent.EventLogInfo.Code = 1
             ISecEvent.EventLogInfo.FunctionName = "NextProcess()"

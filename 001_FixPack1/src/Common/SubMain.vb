@@ -15,14 +15,14 @@ Module SubMain
     Public Sub Main()
         Try
 
-            Dim blnFlag As Boolean = True
+            Dim blnFirstInstance As Boolean = True
             Dim objAppMutex As System.Threading.Mutex = Nothing
 
-            ' When another copy already holds the mutex, blnFlag is False and Main returns without
-            ' showing any dialog.
-            blnFlag = CheckMuTex(objAppMutex)
+            ' When another copy already holds the mutex, blnFirstInstance is False and Main returns
+            ' without showing any dialog.
+            blnFirstInstance = CheckMutex(objAppMutex)
 
-            If blnFlag Then
+            If blnFirstInstance Then
                 ' Administrator rights are checked only after the mutex check, so a second copy
                 ' never shows the permission error.
                 If FixProcess.CheckAdminPermission Then
@@ -115,24 +115,24 @@ Module SubMain
 
             Dim strSourcePath As String = ""
             Dim index As Integer = 0
-            Dim Name As String = ""
-            Dim temp As String = ""
-            Dim Str As String = ""
+            Dim strFolder As String = ""
+            Dim strFolderName As String = ""
+            Dim strInstallFilePath As String = ""
 
             Try
 
-                Dim processs As New FixProcess
+                Dim objFixProcess As New FixProcess
 
-                strSourcePath = processs.GetCurrentDirectory()
+                strSourcePath = objFixProcess.GetCurrentDirectory()
 
                 Dim listFolder() As String = Directory.GetDirectories(strSourcePath)
 
-                Str = strSourcePath + "\" + Common.SubMain.strInstallFileName
+                strInstallFilePath = strSourcePath + "\" + Common.SubMain.strInstallFileName
 
                 ' The path to the install file beside the program must be at most 220 characters.
                 ' For example, a 209-character folder plus "\" plus "DALNORA.EXE" is exactly 220
                 ' and passes.
-                If (Str.Length > 220) Then
+                If (strInstallFilePath.Length > 220) Then
 
                     MessageBox.Show(Messages.STR_FOLDER_NAME_TOO_LONG, _
                                      Messages.STR_ERROR_TITLE, _
@@ -146,12 +146,12 @@ Module SubMain
 
                     ' Only the folder's own name is lower-cased, so "ISec" and "ISEC" both match
                     ' and mstrSource keeps the folder's path as it is, whichever separator it uses.
-                    Name = (listFolder(index)).Trim
-                    temp = Path.GetFileName(Name).ToLower
+                    strFolder = (listFolder(index)).Trim
+                    strFolderName = Path.GetFileName(strFolder).ToLower
 
-                    If temp = "isec" Then
+                    If strFolderName = "isec" Then
 
-                        SubMain.mstrSource = New DirectoryInfo(Name).FullName
+                        SubMain.mstrSource = New DirectoryInfo(strFolder).FullName
                         blnCheckSource = True
                         Exit For
 
@@ -276,14 +276,14 @@ Module SubMain
     ''' closing the handle, when another process owns it. Without a "Global\" prefix the name
     ''' applies per session.
     ''' </summary>
-    Private Function CheckMuTex(ByRef objMuTex As System.Threading.Mutex) As Boolean
+    Private Function CheckMutex(ByRef objMutex As System.Threading.Mutex) As Boolean
 
-        objMuTex = New System.Threading.Mutex(False, "SINGLE_INSTANCE_ISEC_MUTEX")
+        objMutex = New System.Threading.Mutex(False, "SINGLE_INSTANCE_ISEC_MUTEX")
 
-        If Not objMuTex.WaitOne(1, True) Then
+        If Not objMutex.WaitOne(1, True) Then
 
-            objMuTex.Close()
-            objMuTex = Nothing
+            objMutex.Close()
+            objMutex = Nothing
             Return False
 
         End If

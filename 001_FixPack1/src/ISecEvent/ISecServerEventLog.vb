@@ -84,14 +84,14 @@ Public Class EventLogMessage
     '以下、未使用.
     '==================================================================================================================
     'Error: 6000 ~ 6099
-    Public Const INF60O1_1 As String = "IIS is not installed."
-    Public Const INF60O1_2 As String = "Microsoft .NET2.0 is not installed."
-    Public Const INF60O1_3 As String = "IBM DB2 is not installed."
-    Public Const INF60O1_4 As String = "Something is wrong"
+    Public Const INF6001_1 As String = "IIS is not installed."
+    Public Const INF6001_2 As String = "Microsoft .NET2.0 is not installed."
+    Public Const INF6001_3 As String = "IBM DB2 is not installed."
+    Public Const INF6001_4 As String = "Something is wrong"
 
     'Information: 6200 ~ 6299
-    Public Const INF62O1 As String = "ISec Server is installed."
-    Public Const INF62O2 As String = "ISec Server is deleted."
+    Public Const INF6201 As String = "ISec Server is installed."
+    Public Const INF6202 As String = "ISec Server is deleted."
 
 End Class
 
@@ -125,7 +125,7 @@ Public Class EventLogOperator
     ''' lines, the last one wins, and a key that is absent leaves its value unchanged. Any failure
     ''' resets the values to enabled and level 1.
     ''' </summary>
-    Private Sub GetCfgInfo(ByRef strEnable As Boolean, ByRef iLevel As Integer)
+    Private Sub GetCfgInfo(ByRef blnEnable As Boolean, ByRef iLevel As Integer)
 
         Dim stdReader As IO.StreamReader = Nothing
         Dim strText As String = ""
@@ -162,11 +162,11 @@ Public Class EventLogOperator
                     ' it.
                     If strTemp.ToLower = "false" Then
 
-                        strEnable = False
+                        blnEnable = False
 
                     Else
 
-                        strEnable = True
+                        blnEnable = True
 
                     End If
 
@@ -198,7 +198,7 @@ Public Class EventLogOperator
 
             blnClose = True
             iLevel = 1
-            strEnable = True
+            blnEnable = True
 
         Finally
 

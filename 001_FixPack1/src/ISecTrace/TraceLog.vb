@@ -139,7 +139,7 @@ Public Class TraceLog
     ''' </summary>
     Private Shared Sub WriteTimeToLog(ByVal strFileName As String, ByVal strStatus As String, ByVal dtmTime As Date)
         Dim objStream As FileStream = Nothing
-        Dim endcoding As Encoding = Encoding.GetEncoding("UTF-8")
+        Dim objEncoding As Encoding = Encoding.GetEncoding("UTF-8")
         Dim strTemplate As String = ""
         Try
             If Not File.Exists(strFileName) Then
@@ -148,7 +148,7 @@ Public Class TraceLog
             Else
                 objStream = New FileStream(strFileName, FileMode.Open, FileAccess.ReadWrite)
             End If
-            Dim objMyStream As New StreamWriter(objStream, endcoding)
+            Dim objMyStream As New StreamWriter(objStream, objEncoding)
 
             ' Moves to the end so the existing log text is kept and the record is appended.
             objMyStream.BaseStream.Seek(0, SeekOrigin.End)

@@ -34,7 +34,7 @@ Public Class TraceOperator
 
     Private Sub WriteTextFile(ByVal strFileName As String, ByVal intLevel As Integer, ByVal dtmStartDateTime As Date, ByVal strMethodName As String, ByVal objVariable() As VariableInfo, ByVal dtmEndDateTime As Date)
         Dim objStream As FileStream = Nothing
-        Dim endcoding As Encoding = Encoding.GetEncoding("UTF-8")
+        Dim objEncoding As Encoding = Encoding.GetEncoding("UTF-8")
         Dim strTemplate As String = ""
         Dim y As Integer = 0
         Try
@@ -44,7 +44,7 @@ Public Class TraceOperator
             Else
                 objStream = New FileStream(strFileName, FileMode.Open, FileAccess.ReadWrite)
             End If
-            Dim objMyStream As New StreamWriter(objStream, endcoding)
+            Dim objMyStream As New StreamWriter(objStream, objEncoding)
 
             objMyStream.BaseStream.Seek(0, SeekOrigin.End)
 
