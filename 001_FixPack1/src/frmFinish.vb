@@ -24,7 +24,7 @@ Public Class frmFinish
         ISecEvent.EventLogInfo.FunctionName = "btnFinish_Click()"
         ISecEvent.EventLogInfo.ID = 6201
         ISecEvent.EventLogInfo.Info = "ISec Server is installed."
-        ISecEvent.EventLogInfo.Message = "ISec サーバーのインストールが完了しました。"
+        ISecEvent.EventLogInfo.Message = ISecEvent.EventLogMessage.Msg6201
         Dim objEventLog As ISecEvent.EventLogOperator
         objEventLog = New ISecEvent.EventLogOperator
         objEventLog.WriteInformation()

@@ -73,7 +73,7 @@ Public Class frmInstalling
                     ' Ticks of tmrRefreshForm can fire during the modal message box and call
                     ' Activate, so the timer is off while the box is open.
                     tmrRefreshForm.Enabled = False
-                    MessageBox.Show("設定ファイルのアクセスに失敗しました。", "ISec サーバー セットアップ・ウィザード", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(Common.Messages.STR_ERROR_READ_CFG, Common.Messages.STR_ERROR_TITLE, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     tmrRefreshForm.Enabled = True
                     ' frmInstalling_Load reads these shared values, so the next form opens where
                     ' this one stands.
@@ -104,7 +104,7 @@ Public Class frmInstalling
                 '//Check if install file is success or not.
                 If Not objInstaller.SuccessInstall Or Not objInstaller.SuccessCopyAndRename Then
                     tmrRefreshForm.Enabled = False
-                    MessageBox.Show("ファイルをコピーできません。", "ISec サーバー セットアップ・ウィザード", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(Common.Messages.STR_COPY_ERROR, Common.Messages.STR_ERROR_TITLE, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     tmrRefreshForm.Enabled = True
                     Common.SubMain.mstrFlagFrm = "InstallFail"
                     Me.Close()
@@ -149,7 +149,7 @@ Public Class frmInstalling
                     Me.Cursor = Cursors.WaitCursor
                 Catch errWriteConfig As Exception
                     tmrRefreshForm.Enabled = False
-                    MessageBox.Show("設定ファイルのアクセスに失敗しました。", "ISec サーバー セットアップ・ウィザード", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(Common.Messages.STR_FAIL_TO_UPDATE, Common.Messages.STR_ERROR_TITLE, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     tmrRefreshForm.Enabled = True
                     Common.SubMain.mintXLocation = Me.Location.X
                     Common.SubMain.mintYLocation = Me.Location.Y
@@ -204,7 +204,7 @@ Public Class frmInstalling
             ISecEvent.EventLogInfo.FunctionName = "InstallProcessing()"
             ISecEvent.EventLogInfo.ID = 6001
             ISecEvent.EventLogInfo.Info = "Something is wrong" + ex.Message
-            ISecEvent.EventLogInfo.Message = "ISec サーバーのインストールに失敗しました。"
+            ISecEvent.EventLogInfo.Message = ISecEvent.EventLogMessage.Msg6001
             Dim objEvent As New ISecEvent.EventLogOperator
             objEvent.WriteInformation()
         End Try

@@ -65,7 +65,7 @@ Public Class frmReview
             ISecEvent.EventLogInfo.FunctionName = "frmReview_Load()"
             ISecEvent.EventLogInfo.ID = 6001
             ISecEvent.EventLogInfo.Info = "Something is wrong" & ex.Message
-            ISecEvent.EventLogInfo.Message = "ISec サーバーのインストールに失敗しました。"
+            ISecEvent.EventLogInfo.Message = ISecEvent.EventLogMessage.Msg6001
             Dim objEventLog As New ISecEvent.EventLogOperator()
             objEventLog.WriteInformation()
         End Try

@@ -16,7 +16,7 @@ Public Class frmWelcome
     ''' flag as a cancel and asks for confirmation.
     ''' </summary>
     Public Sub NextProcess()
-        Dim objUserReg As New Common.UserRegistryKey(SubMain.mstrInstallKey, "Path")
+        Dim objUserReg As New Common.UserRegistryKey(SubMain.mstrInstallKey, SubMain.STR_REGISTRY_PATH)
         ' Saved so the next step can open at the same spot; Load restores the form from these
         ' values.
         SubMain.mintXLocation = Me.Location.X
@@ -38,10 +38,10 @@ Public Class frmWelcome
                     ISecEvent.EventLogInfo.FunctionName = "NextProcess()"
                     ISecEvent.EventLogInfo.ID = 6001
                     ISecEvent.EventLogInfo.Info = "IBM DB2 is not installed."
-                    ISecEvent.EventLogInfo.Message = "ISec サーバーのインストールに失敗しました。"
+                    ISecEvent.EventLogInfo.Message = ISecEvent.EventLogMessage.Msg6001
                     Dim objEvent As New ISecEvent.EventLogOperator
                     objEvent.WriteInformation()
-                    MessageBox.Show("IBM DB2 Universal Database がインストールされていません。", "ISec サーバー セットアップ・ウィザード", _
+                    MessageBox.Show(Messages.STR_DB2_DOES_NOT_SETUP, Messages.STR_ERROR_TITLE, _
                     MessageBoxButtons.OK, MessageBoxIcon.Error)
                     SubMain.mstrFlagFrm = "InstallFail"
                     Me.Close()
@@ -54,10 +54,10 @@ Public Class frmWelcome
                 ISecEvent.EventLogInfo.FunctionName = "NextProcess()"
                 ISecEvent.EventLogInfo.ID = 6001
                 ISecEvent.EventLogInfo.Info = "IIS is not installed."
-                ISecEvent.EventLogInfo.Message = "ISec サーバーのインストールに失敗しました。"
+                ISecEvent.EventLogInfo.Message = ISecEvent.EventLogMessage.Msg6001
                 Dim objEvent As New ISecEvent.EventLogOperator
                 objEvent.WriteInformation()
-                MessageBox.Show("インターネット インフォメーション サービス (IIS) がインストールされていません。", "ISec サーバー セットアップ・ウィザード", _
+                MessageBox.Show(Messages.STR_IIS_DOES_NOT_INSTALL, Messages.STR_ERROR_TITLE, _
                 MessageBoxButtons.OK, MessageBoxIcon.Error)
                 SubMain.mstrFlagFrm = "InstallFail"
                 Me.Close()
@@ -72,7 +72,7 @@ Public Class frmWelcome
             ISecEvent.EventLogInfo.FunctionName = "NextProcess()"
             ISecEvent.EventLogInfo.ID = 6001
             ISecEvent.EventLogInfo.Info = "Something is wrong" & ex.Message
-            ISecEvent.EventLogInfo.Message = "ISec サーバーのインストールに失敗しました。"
+            ISecEvent.EventLogInfo.Message = ISecEvent.EventLogMessage.Msg6001
             Dim objEvent As New ISecEvent.EventLogOperator
             objEvent.WriteInformation()
             Me.Close()
@@ -81,7 +81,7 @@ Public Class frmWelcome
         Try
             ' An empty value is treated as a failed registry read.
             If SubMain.strPath = "" Then
-                MessageBox.Show("レジストリーのアクセスに失敗しました。" & vbCrLf & "KEY: " & SubMain.mstrInstallKey & "\Path", "ISec サーバー セットアップ・ウィザード", _
+                MessageBox.Show(Messages.STR_CANNOT_FIND_KEY & SubMain.mstrInstallKey & "\Path", Messages.STR_ERROR_TITLE, _
                         MessageBoxButtons.OK, MessageBoxIcon.Error)
                 SubMain.mstrFlagFrm = "InstallFail"
                 Me.Close()
@@ -89,22 +89,22 @@ Public Class frmWelcome
             End If
 
             '--- Add code to check UserName, Password, Port
-            objUserReg = New Common.UserRegistryKey(SubMain.mstrInstallKey, "UserName")
+            objUserReg = New Common.UserRegistryKey(SubMain.mstrInstallKey, SubMain.STR_REGISTRY_USERNAME)
             SubMain.strUserName = objFix.GetRegValue(objUserReg)
-            objUserReg = New Common.UserRegistryKey(SubMain.mstrInstallKey, "Port")
+            objUserReg = New Common.UserRegistryKey(SubMain.mstrInstallKey, SubMain.STR_REGISTRY_PORT)
             ' CInt throws on a non-numeric or empty value. The Catch below then logs it, sets
             ' the ErrorFixPack1_3 flag and closes the form.
             SubMain.intPort = CInt(objFix.GetRegValue(objUserReg))
-            objUserReg = New Common.UserRegistryKey(SubMain.mstrInstallKey, "Password")
+            objUserReg = New Common.UserRegistryKey(SubMain.mstrInstallKey, SubMain.STR_REGISTRY_PASSWORD)
             SubMain.strPassword = ""
             ' The Password value holds a length, not the text, and only that many asterisks are
             ' kept. Example: "5" gives "*****", and 0 or less gives an empty string.
             For i As Integer = 0 To CInt(objFix.GetRegValue(objUserReg)) - 1
-                SubMain.strPassword = SubMain.strPassword & "*"
+                SubMain.strPassword = SubMain.strPassword & SubMain.STR_PASSWORD_CHARACTER
             Next
 
             If Not IO.Directory.Exists(SubMain.strPath) Then
-                MessageBox.Show("設定ファイルのアクセスに失敗しました。", "ISec サーバー セットアップ・ウィザード", _
+                MessageBox.Show(Messages.STR_ERROR_READ_CFG, Messages.STR_ERROR_TITLE, _
                                    MessageBoxButtons.OK, MessageBoxIcon.Error)
                 SubMain.mstrFlagFrm = "InstallFail"
                 Me.Close()
@@ -123,7 +123,7 @@ Public Class frmWelcome
                     Me.Close()
                 End If
             Else
-                MessageBox.Show("設定ファイルのアクセスに失敗しました。", "ISec サーバー セットアップ・ウィザード", _
+                MessageBox.Show(Messages.STR_ERROR_READ_CFG, Messages.STR_ERROR_TITLE, _
                 MessageBoxButtons.OK, MessageBoxIcon.Error)
                 SubMain.mstrFlagFrm = "InstallFail"
                 Me.Close()
@@ -150,7 +150,7 @@ Public Class frmWelcome
             ISecEvent.EventLogInfo.FunctionName = "NextProcess()"
             ISecEvent.EventLogInfo.ID = 6001
             ISecEvent.EventLogInfo.Info = "Something is wrong" & ex.Message
-            ISecEvent.EventLogInfo.Message = "ISec サーバーのインストールに失敗しました。"
+            ISecEvent.EventLogInfo.Message = ISecEvent.EventLogMessage.Msg6001
             Dim objEvent As New ISecEvent.EventLogOperator
             objEvent.WriteInformation()
             SubMain.mstrFlagFrm = "ErrorFixPack1_3"
