@@ -20,7 +20,7 @@ Public Class frmFinish
     End Sub
     Private Sub btnFinish_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFinish.Click
         ' Fields are set first; WriteInformation takes no arguments.
-        ISecEvent.EventLogInfo.Code = CStr(1)
+        ISecEvent.EventLogInfo.Code = "1"
         ISecEvent.EventLogInfo.FunctionName = "btnFinish_Click()"
         ISecEvent.EventLogInfo.ID = 6201
         ISecEvent.EventLogInfo.Info = "ISec Server is installed."

@@ -137,7 +137,7 @@ Public Class frmInstalling
                         ' Any trimmed line holding both "Version" and "=" is replaced whole, e.g.
                         ' "  Version = 1.0" becomes "Version=" plus UpdateVerValue; other lines
                         ' are written back unchanged.
-                        If InStr(arrConfigLines(intLine).ToString.Trim, "Version") > 0 And InStr(arrConfigLines(intLine).ToString.Trim, "=") > 0 Then
+                        If InStr(arrConfigLines(intLine).Trim, "Version") > 0 And InStr(arrConfigLines(intLine).Trim, "=") > 0 Then
                             arrConfigLines(intLine) = "Version=" + Common.SubMain.UpdateVerValue
                         End If
                         ssw.WriteLine(arrConfigLines(intLine))

@@ -146,7 +146,7 @@ Module SubMain
 
                     ' Only the folder's own name is lower-cased, so "ISec" and "ISEC" both match
                     ' and mstrSource keeps the folder's path as it is, whichever separator it uses.
-                    strFolder = (listFolder(index)).Trim
+                    strFolder = listFolder(index).Trim
                     strFolderName = Path.GetFileName(strFolder).ToLower
 
                     If strFolderName = "isec" Then

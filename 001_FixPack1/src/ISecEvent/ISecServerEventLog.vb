@@ -131,7 +131,6 @@ Public Class EventLogOperator
         Dim strText As String = ""
         Dim I As Integer = 0
 
-        Dim objFix As New Common.FixProcess
         Dim arrStr() As String
         Dim blnClose As Boolean = False
 
@@ -149,7 +148,7 @@ Public Class EventLogOperator
 
                 Dim strRecord As String
 
-                strRecord = arrStr(I).ToString.Trim
+                strRecord = arrStr(I).Trim
 
                 If InStr(strRecord, Common.SubMain.strEventLogEnabledKey) > 0 Then
 

@@ -28,7 +28,7 @@ Public Class TraceOperator
         If TraceLog.blnIsEnable AndAlso (TraceLog.intLevel > 0 And TraceLog.intLevel <= 3) Then
             Dim objVariable() As VariableInfo = objTraceInfo.GetArrayOfVariable
             Dim strMethodName As String = objTraceInfo.MethodName
-            WriteTextFile(TraceLog.strFileName, TraceLog.intLevel, dtmEndDateTime, strMethodName, objVariable, dtmStartDateTime)
+            WriteTextFile(TraceLog.strFileName, TraceLog.intLevel, dtmStartDateTime, strMethodName, objVariable, dtmEndDateTime)
         End If
     End Sub
 
@@ -88,8 +88,7 @@ Public Class TraceOperator
     ''' </summary>
     Public Sub CopyAndDeleteTempFile(ByVal strTempFile As String, ByVal strDestination As String)
         Dim objTempFileinfo As New IO.FileInfo(strTempFile)
-        Dim objFolderinfo As IO.DirectoryInfo = Nothing
-        objFolderinfo = New IO.DirectoryInfo(strDestination)
+        Dim objFolderinfo As New IO.DirectoryInfo(strDestination)
         ' The file name is the text after the last backslash.
         Dim strTempFileArray() As String = strTempFile.Split("\"c)
         Try
