@@ -33,10 +33,7 @@ Public Class TraceLog
             End If
 
             'Get AppTraceEnable 
-            Dim blnIsEnableflag As String = ReadConfigFile.AppTraceEnabledKeyValue
-
-            ' "true" in any casing turns tracing on, and every other value turns it off.
-            If blnIsEnableflag.ToLower() = "true" Then
+            If ReadConfigFile.AppTraceEnabledKeyValue Then
                 blnIsEnable = True
             Else
                 blnIsEnable = False

@@ -13,7 +13,6 @@ Public Class Common
     ''' </summary>
     Public Function CutStr(ByVal strInput As String, ByVal intCutLen As Integer)
 
-        Dim intI As Integer = 0
         Dim intMaxLen As Integer = intCutLen
 
         If strInput.Length > intMaxLen Then
@@ -59,9 +58,8 @@ Public Class Common
         Dim blnFlag2 As Boolean
         Dim strInput2 As String = strInput
         Dim strTemp As String = ""
-        Dim intLenDelIttemi As Short = 0
-        Dim intLenNoMonosiri As Short = 0
-        Dim intCntNoMonosiri As Integer = 0
+        Dim intPosDelimiter As Short = 0
+        Dim intPosSpace As Short = 0
 
         '-- 区切り文字セット
         Dim enc As System.Text.Encoding = System.Text.Encoding.UTF8
@@ -77,12 +75,12 @@ Public Class Common
 
             Do While strInput2.Length > intBrkLen + 10
                 '-- 約クリア文字数の前後五文字から区切り記号を見て、あった場合の処理
-                For intLenDelIttemi = intBrkLen + 5 To intBrkLen - 5 Step -1
+                For intPosDelimiter = intBrkLen + 5 To intBrkLen - 5 Step -1
                     ' The scan goes from intBrkLen + 5 down to intBrkLen - 5, so the latest
                     ' delimiter in that window wins. The chunk ends just after that delimiter.
-                    If strDelimiter.IndexOf(strInput2(intLenDelIttemi)) >= 0 Then
-                        strTemp &= Left(strInput2, intLenDelIttemi + 1) & vbCrLf
-                        strInput2 = Right(strInput2, strInput2.Length - (intLenDelIttemi + 1))
+                    If strDelimiter.IndexOf(strInput2(intPosDelimiter)) >= 0 Then
+                        strTemp &= Left(strInput2, intPosDelimiter + 1) & vbCrLf
+                        strInput2 = Right(strInput2, strInput2.Length - (intPosDelimiter + 1))
                         blnFlag1 = True  '-- 区切り文字があった場合
                         Exit For
                     End If
@@ -97,9 +95,9 @@ Public Class Common
                     ' Otherwise the chunk is appended with no line break.
                     If intByteNumber = 1 Then
                         '-- 最後文字は半角文字の場合
-                        For intLenNoMonosiri = intBrkLen - 5 To intBrkLen + 5
+                        For intPosSpace = intBrkLen - 5 To intBrkLen + 5
                             '-- 約クリア文字数の前後五文字から空白を探す処理
-                            If strInput2(intLenNoMonosiri) = " " Then
+                            If strInput2(intPosSpace) = " " Then
                                 blnFlag2 = True  '-- 空白があった場合
                                 Exit For
                             End If
@@ -202,7 +200,7 @@ Public Class Common
 
         Dim strOut As String = ""
         Dim intLoopChar As Integer
-        Dim intNumberByte As Integer = 0
+        Dim intByteCount As Integer = 0
 
         Try
             ' Keeps the leading characters whose UTF-8 bytes fit in intNumberBytes. For example
@@ -212,8 +210,8 @@ Public Class Common
             If System.Text.Encoding.UTF8.GetBytes(strValue).Length > intNumberBytes Then
 
                 For intLoopChar = 0 To strValue.Length
-                    intNumberByte += System.Text.Encoding.UTF8.GetBytes(strValue(intLoopChar)).Length
-                    If intNumberByte > intNumberBytes Then
+                    intByteCount += System.Text.Encoding.UTF8.GetBytes(strValue(intLoopChar)).Length
+                    If intByteCount > intNumberBytes Then
                         Return strOut
                     End If
                     strOut += strValue(intLoopChar)

@@ -23,7 +23,7 @@ Public Class ConnectivityMethods
 
             Dim fileData As Byte()
             Dim numberOfBytes, fileTotalLength As Integer
-            Dim objXML As System.Xml.XmlReaderSettings = New XmlReaderSettings
+            Dim objXMLSettings As System.Xml.XmlReaderSettings = New XmlReaderSettings
             Dim strBuffer As String = ""
 
             objTempTrace.InException = False
@@ -42,13 +42,13 @@ Public Class ConnectivityMethods
             strBuffer = enc.GetString(fileData, 3, fileTotalLength - 3)
 
             '--
-            objXML.IgnoreWhitespace = True
-            objXML.IgnoreProcessingInstructions = True
-            objXML.IgnoreComments = True
+            objXMLSettings.IgnoreWhitespace = True
+            objXMLSettings.IgnoreProcessingInstructions = True
+            objXMLSettings.IgnoreComments = True
 
             ' The reader works over the in-memory string, so the request stream is no longer
             ' needed.
-            Dim objXMLReader As XmlReader = XmlReader.Create(New StringReader(strBuffer), objXML)
+            Dim objXMLReader As XmlReader = XmlReader.Create(New StringReader(strBuffer), objXMLSettings)
 
             ' The whole decoded body is written to the trace.
             objTempTrace.AddVariable("strBuffer", strBuffer)

@@ -81,10 +81,9 @@ Namespace BU.LDAPManagement
         ''' "abc", and a value with no dot comes back whole. A Nothing argument throws.
         ''' </summary>
         Private Shared Function GetBaseDN(ByVal strBaseDN As String) As String
-            Dim strBaseDNs() As String = Nothing
-            Dim _strBaseDN As String = strBaseDN.Trim
-            strBaseDNs = New String(_strBaseDN.Length) {}
-            strBaseDNs = _strBaseDN.Split(".")
+            Dim strBaseDNs() As String
+            Dim strTrimmedBaseDN As String = strBaseDN.Trim
+            strBaseDNs = strTrimmedBaseDN.Split(".")
             Return strBaseDNs(0)
         End Function
 

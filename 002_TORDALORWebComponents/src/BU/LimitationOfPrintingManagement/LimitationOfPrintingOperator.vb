@@ -126,7 +126,7 @@ Namespace BU.LimitationOfPrintingManagement
         ''' </summary>
         Private Shared Function GetNewDateTime(ByVal strResetDate1 As String, ByVal strOldDateTime As String, ByVal intLimitationResetType As Integer, ByVal intResetInterval As Integer) As String
             Dim strNewDateTime As String = ""
-            Dim objDateTimeTmp As Date
+            Dim dtmDateTimeTmp As Date
             Dim objFormatDateTime As New FormatDateTime
             Dim objTraceOperator As New TraceOperator
             Try
@@ -141,7 +141,7 @@ Namespace BU.LimitationOfPrintingManagement
                     strDayOfNewDate = strResetDate1.Substring(strResetDate1.Length - 2, 2)
                 End If
 
-                objDateTimeTmp = Date.Parse(strOldDateTime)
+                dtmDateTimeTmp = Date.Parse(strOldDateTime)
 
                 'LimitationResetType
                 '0= Not reset
@@ -154,53 +154,53 @@ Namespace BU.LimitationOfPrintingManagement
                     'Every N days
                     Case 1
                         Do
-                            objDateTimeTmp = objDateTimeTmp.AddDays(intResetInterval)
-                        Loop Until objDateTimeTmp > Now()
+                            dtmDateTimeTmp = dtmDateTimeTmp.AddDays(intResetInterval)
+                        Loop Until dtmDateTimeTmp > Now()
                         'Every N Weeks
                     Case 2
                         Do
-                            objDateTimeTmp = objDateTimeTmp.AddDays(7 * intResetInterval)
-                        Loop Until objDateTimeTmp > Now()
+                            dtmDateTimeTmp = dtmDateTimeTmp.AddDays(7 * intResetInterval)
+                        Loop Until dtmDateTimeTmp > Now()
                         'Every N months
                     Case 3
                         Do
                             ' The round trip through text in the current culture's general format
                             ' drops fractional seconds.
-                            objDateTimeTmp = CType(objDateTimeTmp.AddMonths(intResetInterval).ToString, Date)
+                            dtmDateTimeTmp = CType(dtmDateTimeTmp.AddMonths(intResetInterval).ToString, Date)
                             ' Type 3 needs strResetDate1 to be a plain day number. A day past the
                             ' month's end is clamped to the last day. For example, day 31 lands on
                             ' the 28th in a 28-day month and goes back to the 31st in the next
                             ' 31-day month.
-                            If CInt(strResetDate1) <= System.DateTime.DaysInMonth(objDateTimeTmp.Year, objDateTimeTmp.Month) Then
-                                objDateTimeTmp = objDateTimeTmp.AddDays(CDbl(strResetDate1) - objDateTimeTmp.Day)
+                            If CInt(strResetDate1) <= System.DateTime.DaysInMonth(dtmDateTimeTmp.Year, dtmDateTimeTmp.Month) Then
+                                dtmDateTimeTmp = dtmDateTimeTmp.AddDays(CDbl(strResetDate1) - dtmDateTimeTmp.Day)
                             Else
-                                objDateTimeTmp = objDateTimeTmp.AddDays(System.DateTime.DaysInMonth(objDateTimeTmp.Year, objDateTimeTmp.Month) - objDateTimeTmp.Day)
+                                dtmDateTimeTmp = dtmDateTimeTmp.AddDays(System.DateTime.DaysInMonth(dtmDateTimeTmp.Year, dtmDateTimeTmp.Month) - dtmDateTimeTmp.Day)
                             End If
-                        Loop Until objDateTimeTmp > Now()
+                        Loop Until dtmDateTimeTmp > Now()
                         'Last days of N months
                     Case 4
                         Dim intDaysOfMonth As Integer
                         Do
-                            objDateTimeTmp = CType(objDateTimeTmp.AddMonths(intResetInterval).ToString, Date)
-                            intDaysOfMonth = System.DateTime.DaysInMonth(objDateTimeTmp.Year, objDateTimeTmp.Month)
+                            dtmDateTimeTmp = CType(dtmDateTimeTmp.AddMonths(intResetInterval).ToString, Date)
+                            intDaysOfMonth = System.DateTime.DaysInMonth(dtmDateTimeTmp.Year, dtmDateTimeTmp.Month)
                             ' Moves to the last day of whatever month the step lands in, for
                             ' example from the 30th to the 31st in a 31-day month.
-                            objDateTimeTmp = objDateTimeTmp.AddDays(intDaysOfMonth - objDateTimeTmp.Day)
-                        Loop Until objDateTimeTmp > Now()
+                            dtmDateTimeTmp = dtmDateTimeTmp.AddDays(intDaysOfMonth - dtmDateTimeTmp.Day)
+                        Loop Until dtmDateTimeTmp > Now()
                         'Specific date of every N years
                     Case 5
                         ' Takes the reset day from the last two characters of strResetDate1.
                         Dim intDateOfNewDate As Integer = strResetDate1.Substring(strResetDate1.Length - 2, 2)
                         Do
-                            objDateTimeTmp = CType(objDateTimeTmp.AddYears(intResetInterval).ToString, Date)
+                            dtmDateTimeTmp = CType(dtmDateTimeTmp.AddYears(intResetInterval).ToString, Date)
                             ' The day is moved only when it exists in that month. Otherwise the
                             ' clamped day from AddYears stays for that year.
-                            If intDateOfNewDate <> objDateTimeTmp.Day And intDateOfNewDate <= System.DateTime.DaysInMonth(objDateTimeTmp.Year, objDateTimeTmp.Month) Then
-                                objDateTimeTmp = objDateTimeTmp.AddDays(intDateOfNewDate - objDateTimeTmp.Day)
+                            If intDateOfNewDate <> dtmDateTimeTmp.Day And intDateOfNewDate <= System.DateTime.DaysInMonth(dtmDateTimeTmp.Year, dtmDateTimeTmp.Month) Then
+                                dtmDateTimeTmp = dtmDateTimeTmp.AddDays(intDateOfNewDate - dtmDateTimeTmp.Day)
                             End If
-                        Loop Until objDateTimeTmp > Now()
+                        Loop Until dtmDateTimeTmp > Now()
                 End Select
-                strNewDateTime = objFormatDateTime.ConvertStr(objDateTimeTmp.ToString)
+                strNewDateTime = objFormatDateTime.ConvertStr(dtmDateTimeTmp.ToString)
 
                 objTraceOperator.AddVariable("strResult", strNewDateTime)
                 objTraceOperator.AddEndDateTime(Now)

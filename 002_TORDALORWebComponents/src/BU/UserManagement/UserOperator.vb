@@ -159,37 +159,37 @@ Namespace BU.UserManagement
             ' This returns Nothing when the provider gives no DataSet or an exception occurs. It
             ' returns an empty UserInfo when the user name matches no row.
             Dim objDS As DataSet
-            Dim objUserRole As UserInfo
+            Dim objUserInfo As UserInfo
             Dim objUserRow As DataRow
             Dim SPSDB As New TORDALOR.Web.Components.DataAccess.SPSDB2Provider
             Try
                 objDS = SPSDB.GetUserInfoByUserName(strUserName, strCurSessionID)
                 If Not objDS Is Nothing Then
-                    objUserRole = New UserInfo
+                    objUserInfo = New UserInfo
                     If objDS.Tables("Users").Rows.Count > 0 Then
                         objUserRow = objDS.Tables("Users").Rows(0)
-                        objUserRole.SerialNo = objUserRow("SerialNo")
-                        objUserRole.UserName = objUserRow("UserName")
-                        objUserRole.Password = objUserRow("Password")
-                        objUserRole.PagesCurrent = objUserRow("PagesCurrent")
-                        objUserRole.ApproverSerialNo = objUserRow("ApproverSerialNo")
-                        objUserRole.Role = objUserRow("Role")
-                        objUserRole.PagesLimitAdded = objUserRow("PagesLimitAdded")
-                        objUserRole.PagesLimitDefault = objUserRow("PagesLimitDefault")
-                        objUserRole.PagesLimitPrinted = objUserRow("PagesLimitPrinted")
-                        objUserRole.NoLimitation = objUserRow("NoLimitation")
+                        objUserInfo.SerialNo = objUserRow("SerialNo")
+                        objUserInfo.UserName = objUserRow("UserName")
+                        objUserInfo.Password = objUserRow("Password")
+                        objUserInfo.PagesCurrent = objUserRow("PagesCurrent")
+                        objUserInfo.ApproverSerialNo = objUserRow("ApproverSerialNo")
+                        objUserInfo.Role = objUserRow("Role")
+                        objUserInfo.PagesLimitAdded = objUserRow("PagesLimitAdded")
+                        objUserInfo.PagesLimitDefault = objUserRow("PagesLimitDefault")
+                        objUserInfo.PagesLimitPrinted = objUserRow("PagesLimitPrinted")
+                        objUserInfo.NoLimitation = objUserRow("NoLimitation")
                         If objUserRow("GroupCode") Is DBNull.Value Then
-                            objUserRole.GroupCode = ""
+                            objUserInfo.GroupCode = ""
                         Else
-                            objUserRole.GroupCode = objUserRow("GroupCode")
+                            objUserInfo.GroupCode = objUserRow("GroupCode")
                         End If
                         If objUserRow("Email") Is DBNull.Value Then
-                            objUserRole.Email = ""
+                            objUserInfo.Email = ""
                         Else
-                            objUserRole.Email = objUserRow("Email")
+                            objUserInfo.Email = objUserRow("Email")
                         End If
                     End If
-                    Return objUserRole
+                    Return objUserInfo
                 Else
                     Return Nothing
                 End If
@@ -294,9 +294,9 @@ Namespace BU.UserManagement
         '[Create ] : 2005/03/31
         '============================================================
         Public Shared Function ResetUsers(ByVal strCurSessionID As String) As Boolean
-            Dim objTORDALOR As New TORDALOR.Web.Components.DataAccess.SPSDB2Provider
+            Dim SPSDB As New TORDALOR.Web.Components.DataAccess.SPSDB2Provider
             Try
-                If objTORDALOR.ResetUsers(strCurSessionID) Then
+                If SPSDB.ResetUsers(strCurSessionID) Then
                     Return True
                 Else
                     Return False
@@ -304,21 +304,21 @@ Namespace BU.UserManagement
             Catch ex As Exception
                 ' The provider message is stored without the prefix the other methods add, and the
                 ' function then returns False by default.
-                m_strErr = objTORDALOR.GetErrMsg
+                m_strErr = SPSDB.GetErrMsg
             End Try
         End Function
 
         Public Shared Function SetLimitationSettingsPerUser(ByVal intPLD As Integer, ByVal intPLA As Integer, ByVal intPLP As Integer, ByVal strUserSerialNo As String, ByVal strCurSessionID As String) As Boolean
-            Dim objTORDALOR As New TORDALOR.Web.Components.DataAccess.SPSDB2Provider
+            Dim SPSDB As New TORDALOR.Web.Components.DataAccess.SPSDB2Provider
             Try
                 ' intPLD, intPLA and intPLP pass through unchanged; no range check happens here.
-                If objTORDALOR.SetLimitationSettingsPerUser(intPLD, intPLA, intPLP, strUserSerialNo, strCurSessionID) Then
+                If SPSDB.SetLimitationSettingsPerUser(intPLD, intPLA, intPLP, strUserSerialNo, strCurSessionID) Then
                     Return True
                 Else
                     Return False
                 End If
             Catch ex As Exception
-                m_strErr = objTORDALOR.GetErrMsg
+                m_strErr = SPSDB.GetErrMsg
                 Return False
             End Try
         End Function
