@@ -51,17 +51,17 @@ Namespace DataAccess
             Dim strSQL As String = ""
             Dim objOleDbConnection As OleDbConnection
             Dim objOleDbCmd As OleDbCommand
-            Dim tmpOleDbDataReader As OleDbDataReader
+            Dim objOleDbDataReader As OleDbDataReader
 
-            Dim ObjFormatDateTime As New FormatDateTime
+            Dim objFormatDateTime As New FormatDateTime
 
             Dim i As Integer
-            Dim strTmp, strTmp1 As String
+            Dim strTmp, strGroup As String
 
-            Dim objSerialNoArray As Integer()
+            Dim arrEventID As Integer()
             Try
-                strFromDate = ObjFormatDateTime.ConvertToTimeStampFormat(strFromDate)
-                strToDate = ObjFormatDateTime.ConvertToTimeStampFormat(strToDate)
+                strFromDate = objFormatDateTime.ConvertToTimeStampFormat(strFromDate)
+                strToDate = objFormatDateTime.ConvertToTimeStampFormat(strToDate)
 
                 objTraceManager.AddStartDateTime(Now)
                 objTraceManager.InException = False
@@ -88,22 +88,22 @@ Namespace DataAccess
 
                 If strGroupCode.Length > 0 And strGroupCode <> "" Then
                     strTmp = strGroupCode
-                    strTmp1 = ""
+                    strGroup = ""
                     If Left(strGroupCode, 3) <> "ALL" Then
                         strSQL = strSQL & " AND ("
                         Do While strTmp.Length > 0
                             If InStr(strTmp, ",") > 0 Then
-                                strTmp1 = Left(strTmp, InStr(strTmp, ",") - 1)
+                                strGroup = Left(strTmp, InStr(strTmp, ",") - 1)
                                 strTmp = Right(strTmp, strTmp.Length - InStr(strTmp, ","))
                             Else
-                                strTmp1 = strTmp
+                                strGroup = strTmp
                                 strTmp = ""
                             End If
-                            strTmp1 = Replace(strTmp1, "'", "''")
+                            strGroup = Replace(strGroup, "'", "''")
                             If i > 0 Then
-                                strSQL = strSQL & " OR Users.GroupCode = '" & strTmp1 & "'"
+                                strSQL = strSQL & " OR Users.GroupCode = '" & strGroup & "'"
                             Else
-                                strSQL = strSQL & " Users.GroupCode = '" & strTmp1 & "'"
+                                strSQL = strSQL & " Users.GroupCode = '" & strGroup & "'"
                             End If
                             i = i + 1
                         Loop
@@ -136,17 +136,17 @@ Namespace DataAccess
 
                 If (strSearchWords <> "") Then
                     ' Get EventID array contains search words in EventMessage table
-                    objSerialNoArray = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
+                    arrEventID = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     strSearchWords = Replace(strSearchWords, "'", "''")
                     strSQL = strSQL & " AND ("
 
                     ' data for JobInfo table
                     strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(11)) like '%" & strSearchWords & "%'"
 
-                    If Not (objSerialNoArray Is Nothing) Then
-                        If (objSerialNoArray.Length > 0) Then
-                            For i = 0 To objSerialNoArray.Length - 1
-                                strSQL = strSQL & " OR JobInfo.EventID = " & objSerialNoArray(i)
+                    If Not (arrEventID Is Nothing) Then
+                        If (arrEventID.Length > 0) Then
+                            For i = 0 To arrEventID.Length - 1
+                                strSQL = strSQL & " OR JobInfo.EventID = " & arrEventID(i)
                             Next
                         End If
                     End If
@@ -185,14 +185,14 @@ Namespace DataAccess
                 objOleDbCmd.CommandTimeout = intCommandTimeout
 
                 Try
-                    tmpOleDbDataReader = objOleDbCmd.ExecuteReader
-                    If tmpOleDbDataReader.Read Then
-                        lngResult = tmpOleDbDataReader("CountJobInfo")
+                    objOleDbDataReader = objOleDbCmd.ExecuteReader
+                    If objOleDbDataReader.Read Then
+                        lngResult = objOleDbDataReader("CountJobInfo")
                     End If
                 Catch ex As Exception
                     EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, ex.Message.ToString, "GetJobInfoByAdmin()", EventLogEntryType.Error, 5002)
                 Finally
-                    If Not tmpOleDbDataReader Is Nothing Then tmpOleDbDataReader.Close()
+                    If Not objOleDbDataReader Is Nothing Then objOleDbDataReader.Close()
                     objOleDbConnection.Close()
                 End Try
 
@@ -230,15 +230,15 @@ Namespace DataAccess
             Dim objOleDbDtAdapter As OleDbDataAdapter
             Dim objDataSet As DataSet
 
-            Dim ObjFormatDateTime As New FormatDateTime
+            Dim objFormatDateTime As New FormatDateTime
 
             Dim i As Integer
-            Dim strTmp, strTmp1 As String
+            Dim strTmp, strGroup As String
 
-            Dim objSerialNoArray As Integer()
+            Dim arrEventID As Integer()
             Try
-                strFromDate = ObjFormatDateTime.ConvertToTimeStampFormat(strFromDate)
-                strToDate = ObjFormatDateTime.ConvertToTimeStampFormat(strToDate)
+                strFromDate = objFormatDateTime.ConvertToTimeStampFormat(strFromDate)
+                strToDate = objFormatDateTime.ConvertToTimeStampFormat(strToDate)
 
                 objTraceManager.AddStartDateTime(Now)
                 objTraceManager.InException = False
@@ -272,22 +272,22 @@ Namespace DataAccess
 
                 If strGroupCode.Length > 0 Then
                     strTmp = strGroupCode
-                    strTmp1 = ""
+                    strGroup = ""
                     If Left(strGroupCode, 3) <> "ALL" Then
                         strSQL = strSQL & " AND ("
                         Do While strTmp.Length > 0
                             If InStr(strTmp, ",") > 0 Then
-                                strTmp1 = Left(strTmp, InStr(strTmp, ",") - 1)
+                                strGroup = Left(strTmp, InStr(strTmp, ",") - 1)
                                 strTmp = Right(strTmp, strTmp.Length - InStr(strTmp, ","))
                             Else
-                                strTmp1 = strTmp
+                                strGroup = strTmp
                                 strTmp = ""
                             End If
-                            strTmp1 = Replace(strTmp1, "'", "''")
+                            strGroup = Replace(strGroup, "'", "''")
                             If i > 0 Then
-                                strSQL = strSQL & " OR Users.GroupCode = '" & strTmp1 & "'"
+                                strSQL = strSQL & " OR Users.GroupCode = '" & strGroup & "'"
                             Else
-                                strSQL = strSQL & " Users.GroupCode = '" & strTmp1 & "'"
+                                strSQL = strSQL & " Users.GroupCode = '" & strGroup & "'"
                             End If
                             i = i + 1
                         Loop
@@ -320,17 +320,17 @@ Namespace DataAccess
 
                 If (strSearchWords <> "") Then
                     ' Get EventID array contains search words in EventMessage table
-                    objSerialNoArray = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
+                    arrEventID = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     strSearchWords = Replace(strSearchWords, "'", "''")
                     strSQL = strSQL & " AND ("
 
                     ' data for JobInfo table
                     strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(11)) like '%" & strSearchWords & "%'"
 
-                    If Not (objSerialNoArray Is Nothing) Then
-                        If (objSerialNoArray.Length > 0) Then
-                            For i = 0 To objSerialNoArray.Length - 1
-                                strSQL = strSQL & " OR JobInfo.EventID = " & objSerialNoArray(i)
+                    If Not (arrEventID Is Nothing) Then
+                        If (arrEventID.Length > 0) Then
+                            For i = 0 To arrEventID.Length - 1
+                                strSQL = strSQL & " OR JobInfo.EventID = " & arrEventID(i)
                             Next
                         End If
                     End If
@@ -434,15 +434,15 @@ Namespace DataAccess
             Dim objTraceManager As New TraceOperator
             Dim strSQL As String = ""
 
-            Dim ObjFormatDateTime As New FormatDateTime
+            Dim objFormatDateTime As New FormatDateTime
 
             Dim i As Integer
-            Dim strTmp, strTmp1 As String
+            Dim strTmp, strGroup As String
 
-            Dim objSerialNoArray As Integer()
+            Dim arrEventID As Integer()
             Try
-                strFromDate = ObjFormatDateTime.ConvertToTimeStampFormat(strFromDate)
-                strToDate = ObjFormatDateTime.ConvertToTimeStampFormat(strToDate)
+                strFromDate = objFormatDateTime.ConvertToTimeStampFormat(strFromDate)
+                strToDate = objFormatDateTime.ConvertToTimeStampFormat(strToDate)
 
                 objTraceManager.AddStartDateTime(Now)
                 objTraceManager.InException = False
@@ -476,22 +476,22 @@ Namespace DataAccess
 
                 If strGroupCode.Length > 0 Then
                     strTmp = strGroupCode
-                    strTmp1 = ""
+                    strGroup = ""
                     If Left(strGroupCode, 3) <> "ALL" Then
                         strSQL = strSQL & " AND ("
                         Do While strTmp.Length > 0
                             If InStr(strTmp, ",") > 0 Then
-                                strTmp1 = Left(strTmp, InStr(strTmp, ",") - 1)
+                                strGroup = Left(strTmp, InStr(strTmp, ",") - 1)
                                 strTmp = Right(strTmp, strTmp.Length - InStr(strTmp, ","))
                             Else
-                                strTmp1 = strTmp
+                                strGroup = strTmp
                                 strTmp = ""
                             End If
-                            strTmp1 = Replace(strTmp1, "'", "''")
+                            strGroup = Replace(strGroup, "'", "''")
                             If i > 0 Then
-                                strSQL = strSQL & " OR Users.GroupCode = '" & strTmp1 & "'"
+                                strSQL = strSQL & " OR Users.GroupCode = '" & strGroup & "'"
                             Else
-                                strSQL = strSQL & " Users.GroupCode = '" & strTmp1 & "'"
+                                strSQL = strSQL & " Users.GroupCode = '" & strGroup & "'"
                             End If
                             i = i + 1
                         Loop
@@ -524,17 +524,17 @@ Namespace DataAccess
 
                 If (strSearchWords <> "") Then
                     ' Get EventID array contains search words in EventMessage table
-                    objSerialNoArray = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
+                    arrEventID = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     strSearchWords = Replace(strSearchWords, "'", "''")
                     strSQL = strSQL & " AND ("
 
                     ' data for JobInfo table
                     strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(11)) like '%" & strSearchWords & "%'"
 
-                    If Not (objSerialNoArray Is Nothing) Then
-                        If (objSerialNoArray.Length > 0) Then
-                            For i = 0 To objSerialNoArray.Length - 1
-                                strSQL = strSQL & " OR JobInfo.EventID = " & objSerialNoArray(i)
+                    If Not (arrEventID Is Nothing) Then
+                        If (arrEventID.Length > 0) Then
+                            For i = 0 To arrEventID.Length - 1
+                                strSQL = strSQL & " OR JobInfo.EventID = " & arrEventID(i)
                             Next
                         End If
                     End If

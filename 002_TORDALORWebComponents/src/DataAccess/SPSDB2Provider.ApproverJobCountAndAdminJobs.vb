@@ -26,7 +26,7 @@ Namespace DataAccess
 
             Dim objTraceOperator As New TraceOperator
             Dim x As Integer
-            Dim sarrEventID As Integer()
+            Dim arrEventID As Integer()
             Dim lngResult As Long = 0
             Dim intEventCount As Integer = 0
             Dim strSQL As String = ""
@@ -107,7 +107,7 @@ Namespace DataAccess
                 If Not strSearchWords = "" Then
 
                     ' get all Event_ID which below to
-                    sarrEventID = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
+                    arrEventID = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     ' The search words are wrapped in % for a substring match. A % or _ inside the
                     ' words also acts as a wildcard.
                     Dim strSearchPattern As String = "%" & strSearchWords & "%"
@@ -115,12 +115,12 @@ Namespace DataAccess
                     strSQL &= " AND ("
                     ' Numeric columns are cast to CHAR(11) so LIKE can compare them as text.
                     strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(11)) like ?"
-                    If Not sarrEventID Is Nothing AndAlso sarrEventID.Length > 0 Then
-                        For x = 0 To sarrEventID.Length - 1 Step 1
+                    If Not arrEventID Is Nothing AndAlso arrEventID.Length > 0 Then
+                        For x = 0 To arrEventID.Length - 1 Step 1
                             ' Event IDs found through the search words are written in as numbers,
                             ' not placeholders. They add no "?" and do not change the padding
                             ' below.
-                            strSQL = strSQL & " OR JobInfo.EventID = " & sarrEventID(x)
+                            strSQL = strSQL & " OR JobInfo.EventID = " & arrEventID(x)
                         Next
                     End If
                     strSQL = strSQL & " OR JobInfo.UserSerialNo like ?"
@@ -215,7 +215,7 @@ Namespace DataAccess
 
             Dim objTraceOperator As New TraceOperator
             Dim x As Integer
-            Dim sarrEventID As Integer()
+            Dim arrEventID As Integer()
             Dim intEventCount As Integer = 0
             Dim strSQL As String = ""
 
@@ -319,14 +319,14 @@ Namespace DataAccess
                 If Not strSearchWords = "" Then
 
                     ' get all Event_ID which below to
-                    sarrEventID = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
+                    arrEventID = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     Dim strSearchPattern As String = "%" & strSearchWords & "%"
 
                     strSQL &= " AND ("
                     strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(11)) like ?"
-                    If Not sarrEventID Is Nothing AndAlso sarrEventID.Length > 0 Then
-                        For x = 0 To sarrEventID.Length - 1 Step 1
-                            strSQL = strSQL & " OR JobInfo.EventID = " & sarrEventID(x)
+                    If Not arrEventID Is Nothing AndAlso arrEventID.Length > 0 Then
+                        For x = 0 To arrEventID.Length - 1 Step 1
+                            strSQL = strSQL & " OR JobInfo.EventID = " & arrEventID(x)
                         Next
                     End If
                     strSQL = strSQL & " OR JobInfo.UserSerialNo like ?"
@@ -448,7 +448,7 @@ Namespace DataAccess
 
             Dim objTraceOperator As New TraceOperator
             Dim x As Integer
-            Dim sarrEventID As Integer()
+            Dim arrEventID As Integer()
             Dim intEventCount As Integer = 0
             Dim strSQL As String = ""
 
@@ -543,14 +543,14 @@ Namespace DataAccess
                 If Not strSearchWords = "" Then
 
                     ' get all Event_ID which below to
-                    sarrEventID = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
+                    arrEventID = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     Dim strSearchPattern As String = "%" & strSearchWords & "%"
 
                     strSQL &= " AND ("
                     strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(11)) like ?"
-                    If Not sarrEventID Is Nothing AndAlso sarrEventID.Length > 0 Then
-                        For x = 0 To sarrEventID.Length - 1 Step 1
-                            strSQL = strSQL & " OR JobInfo.EventID = " & sarrEventID(x)
+                    If Not arrEventID Is Nothing AndAlso arrEventID.Length > 0 Then
+                        For x = 0 To arrEventID.Length - 1 Step 1
+                            strSQL = strSQL & " OR JobInfo.EventID = " & arrEventID(x)
                         Next
                     End If
                     strSQL = strSQL & " OR JobInfo.UserSerialNo like ?"

@@ -326,12 +326,12 @@ Namespace DataAccess
                 objTraceOperator.AddVariable("strSQL", strSQL)
 
                 Dim myData As New DataSet
-                Dim myCmd As New OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
+                Dim myDataAdapter As New OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
 
                 ' Try to acquire the object
                 blnEnteredOK = Threading.Monitor.TryEnter(objSynchDB2, TimeOutSyn)
                 Try
-                    myCmd.Fill(myData)
+                    myDataAdapter.Fill(myData)
                 Catch ex As Exception
                     EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, ex.Message.ToString, "GetJobInfoByAppSerialNo()", EventLogEntryType.Error, 5002)
                     Throw
@@ -501,17 +501,17 @@ Namespace DataAccess
                 objTraceOperator.AddVariable("strSQL", strSQL)
 
                 Dim myData As New DataSet
-                Dim myCmd As New OleDbDataAdapter
+                Dim myDataAdapter As New OleDbDataAdapter
                 Dim myOleCom As OleDbCommand = New OleDbCommand(strSQL, GetConnection(strCurSessionID))
                 '****Set the Command Time Out
                 myOleCom.CommandTimeout = intCommandTimeout
-                myCmd.SelectCommand = myOleCom
+                myDataAdapter.SelectCommand = myOleCom
 
                 ' Try to acquire the object
                 blnEnteredOK = Threading.Monitor.TryEnter(objSynchDB2, TimeOutSyn)
                 If blnEnteredOK Then
                     Try
-                        myCmd.Fill(myData)
+                        myDataAdapter.Fill(myData)
                     Catch ex As Exception
                         EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, ex.Message.ToString, "GetJobInfoByAppSerialNo()", EventLogEntryType.Error, 5002)
                         Throw

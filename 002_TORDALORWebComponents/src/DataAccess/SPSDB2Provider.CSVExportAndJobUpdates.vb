@@ -34,9 +34,9 @@ Namespace DataAccess
                 Dim strHead As String
                 Dim strDetail As String
                 Dim blnNewPageStatus As Boolean
-                Dim strEncode As Encoding
+                Dim objEncoding As Encoding
                 Dim strOneLine As String
-                Dim column_count As Integer
+                Dim intColumn As Integer
                 Dim objOleDBCommand As OleDbCommand
                 Dim fdt As FormatDateTime
                 Dim ds As DataSet
@@ -57,7 +57,7 @@ Namespace DataAccess
                 objOleDBDataReader = objOleDBCommand.ExecuteReader()
 
                 'This part to write the data in 
-                strEncode = System.Text.Encoding.GetEncoding("Shift-JIS")
+                objEncoding = System.Text.Encoding.GetEncoding("Shift-JIS")
                 ' Clearing first drops any page output already buffered, so the download contains
                 ' only the CSV bytes written below.
                 response.Clear()
@@ -99,50 +99,50 @@ Namespace DataAccess
                     strHead = strHead & My.Resources.CSV29 & ","
                     strHead = strHead & My.Resources.CSV30 & ","
                     strHead = strHead & My.Resources.CSV31 & vbNewLine
-                    response.BinaryWrite(strEncode.GetBytes(strHead))
+                    response.BinaryWrite(objEncoding.GetBytes(strHead))
 
                 End If
 
-                column_count = 0
+                intColumn = 0
                 While objOleDBDataReader.Read()
                     ''Add Data
-                    For column_count = 0 To objOleDBDataReader.FieldCount - 1
+                    For intColumn = 0 To objOleDBDataReader.FieldCount - 1
                         ' Values for which IndexOf(",") >= 0 are wrapped in double quotes. Columns
                         ' 1, 2, 3, 9, 10, 15 and 16 get the same mapping in both branches. Columns
                         ' 12, 17, 22 to 24 and 30 are mapped only in the unquoted branch; in the
                         ' quoted branch they are written as read.
-                        If objOleDBDataReader(column_count).ToString.IndexOf(",") >= 0 Then
-                            Select Case column_count
+                        If objOleDBDataReader(intColumn).ToString.IndexOf(",") >= 0 Then
+                            Select Case intColumn
                                 Case 1 'Replace Event message with EventMessageID
                                     ' The numeric event ID in column 1 is replaced with its
                                     ' message text from ds. CInt throws on a non-numeric value,
                                     ' which ends the export through the Catch below.
-                                    strOneLine = strOneLine & ControlChars.Quote & JobOperator.GetEventMessageByEventID_New(CInt(objOleDBDataReader(column_count).ToString.Trim), ds) & ControlChars.Quote & ","
+                                    strOneLine = strOneLine & ControlChars.Quote & JobOperator.GetEventMessageByEventID_New(CInt(objOleDBDataReader(intColumn).ToString.Trim), ds) & ControlChars.Quote & ","
                                 Case 2 'Do not display hour and minus when export
-                                    strOneLine = strOneLine & ControlChars.Quote & fdt.FormatDate(objOleDBDataReader(column_count).ToString) & ControlChars.Quote & ","
+                                    strOneLine = strOneLine & ControlChars.Quote & fdt.FormatDate(objOleDBDataReader(intColumn).ToString) & ControlChars.Quote & ","
                                 Case 3 'Do not display hour and minus when export
-                                    strOneLine = strOneLine & ControlChars.Quote & fdt.FormatTime(objOleDBDataReader(column_count).ToString) & ControlChars.Quote & ","
+                                    strOneLine = strOneLine & ControlChars.Quote & fdt.FormatTime(objOleDBDataReader(intColumn).ToString) & ControlChars.Quote & ","
                                 Case 9 'Start Time
                                     ' This all-zero timestamp marks a time that was never set. It
                                     ' exports as a single space, not as the literal text.
-                                    If objOleDBDataReader(column_count).ToString.Trim = "0000/00/00 00:00:00" Then
+                                    If objOleDBDataReader(intColumn).ToString.Trim = "0000/00/00 00:00:00" Then
                                         strOneLine = strOneLine & ControlChars.Quote & " " & ControlChars.Quote & ","
                                     Else
-                                        strOneLine = strOneLine & ControlChars.Quote & objOleDBDataReader(column_count).ToString & ControlChars.Quote & ","
+                                        strOneLine = strOneLine & ControlChars.Quote & objOleDBDataReader(intColumn).ToString & ControlChars.Quote & ","
                                     End If
                                 Case 10 'End Time
-                                    If objOleDBDataReader(column_count).ToString.Trim = "0000/00/00 00:00:00" Then
+                                    If objOleDBDataReader(intColumn).ToString.Trim = "0000/00/00 00:00:00" Then
                                         strOneLine = strOneLine & ControlChars.Quote & " " & ControlChars.Quote & ","
                                     Else
-                                        strOneLine = strOneLine & ControlChars.Quote & objOleDBDataReader(column_count).ToString & ControlChars.Quote & ","
+                                        strOneLine = strOneLine & ControlChars.Quote & objOleDBDataReader(intColumn).ToString & ControlChars.Quote & ","
                                     End If
 
                                 ' Codes 1 and 2 become the two text labels; any other code exports
                                 ' as a single space.
                                 Case 15 'カラー
-                                    If objOleDBDataReader(column_count).ToString.Trim = "1" Then 'モノクロ
+                                    If objOleDBDataReader(intColumn).ToString.Trim = "1" Then 'モノクロ
                                         strOneLine = strOneLine & ControlChars.Quote & "モノクロ" & ControlChars.Quote & ","
-                                    ElseIf objOleDBDataReader(column_count).ToString.Trim = "2" Then 'カラー
+                                    ElseIf objOleDBDataReader(intColumn).ToString.Trim = "2" Then 'カラー
                                         strOneLine = strOneLine & ControlChars.Quote & "カラー" & ControlChars.Quote & ","
                                     Else
                                         strOneLine = strOneLine & ControlChars.Quote & " " & ControlChars.Quote & ","
@@ -151,39 +151,39 @@ Namespace DataAccess
                                 ' Codes 1 to 3 map to the single-sided, short-edge duplex and
                                 ' long-edge duplex labels; anything else is a single space.
                                 Case 16
-                                    If objOleDBDataReader(column_count).ToString.Trim = "1" Then 'Single-sided printing
+                                    If objOleDBDataReader(intColumn).ToString.Trim = "1" Then 'Single-sided printing
                                         strOneLine = strOneLine & ControlChars.Quote & "片面印刷" & ControlChars.Quote & ","
-                                    ElseIf objOleDBDataReader(column_count).ToString.Trim = "2" Then 'Short-edge duplex printing
+                                    ElseIf objOleDBDataReader(intColumn).ToString.Trim = "2" Then 'Short-edge duplex printing
                                         strOneLine = strOneLine & ControlChars.Quote & "短辺とじ両面印刷" & ControlChars.Quote & ","
-                                    ElseIf objOleDBDataReader(column_count).ToString.Trim = "3" Then 'Long-edge duplex printing
+                                    ElseIf objOleDBDataReader(intColumn).ToString.Trim = "3" Then 'Long-edge duplex printing
                                         strOneLine = strOneLine & ControlChars.Quote & "長辺とじ両面印刷" & ControlChars.Quote & ","
                                     Else
                                         strOneLine = strOneLine & ControlChars.Quote & " " & ControlChars.Quote & ","
                                     End If
                                 Case Else
-                                    strOneLine = strOneLine & ControlChars.Quote & objOleDBDataReader(column_count).ToString & ControlChars.Quote & ","
+                                    strOneLine = strOneLine & ControlChars.Quote & objOleDBDataReader(intColumn).ToString & ControlChars.Quote & ","
 
                             End Select
                         Else
-                            Select Case column_count
+                            Select Case intColumn
                                 Case 1 'Replace Event message with EventMessageID
-                                    strOneLine = strOneLine & JobOperator.GetEventMessageByEventID_New(CInt(objOleDBDataReader(column_count).ToString.Trim), ds) & ","
+                                    strOneLine = strOneLine & JobOperator.GetEventMessageByEventID_New(CInt(objOleDBDataReader(intColumn).ToString.Trim), ds) & ","
                                 Case 2 'Do not display hour and minus when export
-                                    strOneLine = strOneLine & fdt.FormatDate(objOleDBDataReader(column_count).ToString) & ","
+                                    strOneLine = strOneLine & fdt.FormatDate(objOleDBDataReader(intColumn).ToString) & ","
                                 Case 3 'Do not display hour and minus when export
-                                    strOneLine = strOneLine & fdt.FormatTime(objOleDBDataReader(column_count).ToString) & ","
+                                    strOneLine = strOneLine & fdt.FormatTime(objOleDBDataReader(intColumn).ToString) & ","
 
                                 Case 9 'Start Time
-                                    If objOleDBDataReader(column_count).ToString.Trim = "0000/00/00 00:00:00" Then
+                                    If objOleDBDataReader(intColumn).ToString.Trim = "0000/00/00 00:00:00" Then
                                         strOneLine = strOneLine & " ,"
                                     Else
-                                        strOneLine = strOneLine & objOleDBDataReader(column_count).ToString & ","
+                                        strOneLine = strOneLine & objOleDBDataReader(intColumn).ToString & ","
                                     End If
                                 Case 10 'End Time
-                                    If objOleDBDataReader(column_count).ToString.Trim = "0000/00/00 00:00:00" Then
+                                    If objOleDBDataReader(intColumn).ToString.Trim = "0000/00/00 00:00:00" Then
                                         strOneLine = strOneLine & " ,"
                                     Else
-                                        strOneLine = strOneLine & objOleDBDataReader(column_count).ToString & ","
+                                        strOneLine = strOneLine & objOleDBDataReader(intColumn).ToString & ","
                                     End If
                                     'If the unprinted file is deleted, replace deleted time with empty string; otherwise, show deleted time still.
                                 Case 12, 17 'Deleted Time, Printing Start Time
@@ -192,22 +192,22 @@ Namespace DataAccess
                                     If objOleDBDataReader(1).ToString.Trim <> "1" Then 'Only keeps deleted time if eventlogid = 1 (with eventlogid =1, file still exists on the server)
                                         strOneLine = strOneLine & " ,"
                                     Else
-                                        strOneLine = strOneLine & objOleDBDataReader(column_count).ToString & ","
+                                        strOneLine = strOneLine & objOleDBDataReader(intColumn).ToString & ","
                                     End If
                                 Case 15 'カラー
-                                    If objOleDBDataReader(column_count).ToString.Trim = "1" Then 'モノクロ
+                                    If objOleDBDataReader(intColumn).ToString.Trim = "1" Then 'モノクロ
                                         strOneLine = strOneLine & "モノクロ" & ","
-                                    ElseIf objOleDBDataReader(column_count).ToString.Trim = "2" Then 'カラー
+                                    ElseIf objOleDBDataReader(intColumn).ToString.Trim = "2" Then 'カラー
                                         strOneLine = strOneLine & "カラー" & ","
                                     Else
                                         strOneLine = strOneLine & " ,"
                                     End If
                                 Case 16
-                                    If objOleDBDataReader(column_count).ToString.Trim = "1" Then 'Single-sided printing
+                                    If objOleDBDataReader(intColumn).ToString.Trim = "1" Then 'Single-sided printing
                                         strOneLine = strOneLine & "片面印刷" & ","
-                                    ElseIf objOleDBDataReader(column_count).ToString.Trim = "2" Then 'Short-edge duplex printing
+                                    ElseIf objOleDBDataReader(intColumn).ToString.Trim = "2" Then 'Short-edge duplex printing
                                         strOneLine = strOneLine & "短辺とじ両面印刷" & ","
-                                    ElseIf objOleDBDataReader(column_count).ToString.Trim = "3" Then 'Long-edge duplex printing
+                                    ElseIf objOleDBDataReader(intColumn).ToString.Trim = "3" Then 'Long-edge duplex printing
                                         strOneLine = strOneLine & "長辺とじ両面印刷" & ","
                                     Else
                                         strOneLine = strOneLine & " ,"
@@ -218,9 +218,9 @@ Namespace DataAccess
                                     If objOleDBDataReader(1).ToString.Trim <> "1" Then
                                         strOneLine = strOneLine & " ,"
                                     Else
-                                        If objOleDBDataReader(column_count).ToString.Trim = "1" Then
+                                        If objOleDBDataReader(intColumn).ToString.Trim = "1" Then
                                             strOneLine = strOneLine & "はい" & ","
-                                        ElseIf objOleDBDataReader(column_count).ToString.Trim = "0" Then
+                                        ElseIf objOleDBDataReader(intColumn).ToString.Trim = "0" Then
                                             strOneLine = strOneLine & "いいえ" & ","
                                         Else
                                             strOneLine = strOneLine & " ,"
@@ -229,25 +229,25 @@ Namespace DataAccess
                                 ' Values 1 and 0 map to the two hold labels; other values export
                                 ' as a single space.
                                 Case 30 'For Temporary Stop or Print
-                                    If objOleDBDataReader(column_count).ToString.Trim = "1" Then
+                                    If objOleDBDataReader(intColumn).ToString.Trim = "1" Then
                                         strOneLine = strOneLine & "一時保留後に印刷" & ","
-                                    ElseIf objOleDBDataReader(column_count).ToString.Trim = "0" Then
+                                    ElseIf objOleDBDataReader(intColumn).ToString.Trim = "0" Then
                                         strOneLine = strOneLine & "一時保留しないで印刷" & ","
                                     Else
                                         strOneLine = strOneLine & " ,"
                                     End If
                                 Case Else
-                                    strOneLine = strOneLine & objOleDBDataReader(column_count).ToString & ","
+                                    strOneLine = strOneLine & objOleDBDataReader(intColumn).ToString & ","
                             End Select
                         End If
 
-                    Next column_count
+                    Next intColumn
                     ''Remove the last comma before comma line end
                     strOneLine = strOneLine.Substring(0, strOneLine.Length - 1) & vbNewLine
 
                     ' Each row is encoded to Shift-JIS and written as soon as it is built, so only
                     ' one row is held in memory at a time.
-                    response.BinaryWrite(strEncode.GetBytes(strOneLine))
+                    response.BinaryWrite(objEncoding.GetBytes(strOneLine))
                     strOneLine = ""
                 End While
 
@@ -499,24 +499,23 @@ Namespace DataAccess
 #Region "Delete JobInfo"
         ''' <summary>
         ''' Deletes every JobInfo row whose StartTime lies between the two dates, inclusive, in
-        ''' committed batches of iOffset rows. The shared lock is held for the whole loop.
+        ''' committed batches of intBatchSize rows. The shared lock is held for the whole loop.
         ''' </summary>
         Public Overrides Function DeleteJobInfoByDate(ByVal strFromDate As String, _
                                                       ByVal strToDate As String, _
                                                       ByVal strCurSessionID As String) As Boolean
-            Dim BTransaction As OleDbTransaction
+            Dim objTransaction As OleDbTransaction
             Dim objTraceManagement As New TraceOperator
             Dim strSQL As String = ""
             Dim fdt As FormatDateTime
 
             Dim objOleDBCommand As OleDbCommand
             Dim objOleDBConnection As OleDbConnection
-            Dim iOffset As Integer
+            Dim intBatchSize As Integer
             Dim intReturnValue As Integer
 
-            ' This is the batch size: the maximum number of rows removed per statement and per
-            ' commit.
-            iOffset = 10000
+            ' The maximum number of rows removed per statement and per commit.
+            intBatchSize = 10000
             objOleDBCommand = New OleDbCommand()
             fdt = New FormatDateTime()
 
@@ -532,14 +531,14 @@ Namespace DataAccess
                 objTraceManagement.AddVariable("strFromDate", strFromDate)
                 objTraceManagement.AddVariable("strToDate", strToDate)
 
-                ' Each execution deletes at most iOffset rows from the inclusive StartTime range,
-                ' using a DB2 delete from a fullselect limited by FETCH FIRST. With 25,000
-                ' matching rows and iOffset = 10000, the loop runs four times, removing 10000,
+                ' Each execution deletes at most intBatchSize rows from the inclusive StartTime
+                ' range, using a DB2 delete from a fullselect limited by FETCH FIRST. With 25,000
+                ' matching rows and intBatchSize = 10000, the loop runs four times, removing 10000,
                 ' 10000, 5000 and then 0 rows, which ends it.
                 strSQL = "DELETE FROM (SELECT * FROM JobInfo WHERE "
                 strSQL = strSQL & " JobInfo.StartTime >= ?"
                 strSQL = strSQL & " AND JobInfo.StartTime <= ?"
-                strSQL = strSQL & " FETCH FIRST " & iOffset & " ROWS ONLY)"
+                strSQL = strSQL & " FETCH FIRST " & intBatchSize & " ROWS ONLY)"
                 objTraceManagement.AddVariable("strSQL", strSQL)
 
                 objOleDBConnection = GetConnection(strCurSessionID)
@@ -556,18 +555,18 @@ Namespace DataAccess
                         ' one begins. Batches already committed stay deleted if a later one fails,
                         ' and a rollback only undoes the batch in progress.
                         Do
-                            BTransaction = objOleDBConnection.BeginTransaction()
-                            objOleDBCommand.Transaction = BTransaction
+                            objTransaction = objOleDBConnection.BeginTransaction()
+                            objOleDBCommand.Transaction = objTransaction
                             objOleDBCommand.CommandText = strSQL
                             intReturnValue = objOleDBCommand.ExecuteNonQuery()
-                            BTransaction.Commit()
+                            objTransaction.Commit()
                         Loop While (intReturnValue <> 0)
 
                     Catch ex As Exception
                         Try
                             ' A failing rollback is swallowed here, and the Finally block below
                             ' still releases the lock.
-                            BTransaction.Rollback()
+                            objTransaction.Rollback()
                         Catch ex2 As Exception
 
                         End Try

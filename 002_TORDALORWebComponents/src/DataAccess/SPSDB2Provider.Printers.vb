@@ -29,7 +29,7 @@ Partial Public Class SPSDB2Provider
 
 
             ' Fill opens the connection if it is closed and closes it again afterwards.
-            Dim myCommand As New OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
+            Dim myDataAdapter As New OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
 
             ' objSynchDB2 is Shared, so this lock serializes database calls across every provider
             ' instance in the process. TryEnter waits at most TimeOutSyn milliseconds. If that
@@ -39,7 +39,7 @@ Partial Public Class SPSDB2Provider
 
             If (blnEnteredOK = True) Then
                 Try
-                    myCommand.Fill(ds)
+                    myDataAdapter.Fill(ds)
                 Catch ex As Exception
                     Throw
                 Finally
@@ -98,13 +98,13 @@ Partial Public Class SPSDB2Provider
 
             myTraceLog.AddVariable("strSQL", strSQL)
 
-            Dim myCommand As New OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
+            Dim myDataAdapter As New OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
 
             blnEnteredOK = System.Threading.Monitor.TryEnter(objSynchDB2, TimeOutSyn)
 
             If (blnEnteredOK = True) Then
                 Try
-                    myCommand.Fill(ds)
+                    myDataAdapter.Fill(ds)
                 Catch ex As Exception
                     Throw
                 Finally
@@ -139,16 +139,16 @@ Partial Public Class SPSDB2Provider
 
             strSQL = "SELECT * FROM Printers WHERE PrinterName = ?"
             myTraceLog.AddVariable("strSQL", strSQL)
-            Dim myCommand As New OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
+            Dim myDataAdapter As New OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
             ' A Nothing name is bound as an empty string rather than DBNull, so the comparison is
             ' always against a string value.
-            myCommand.SelectCommand.Parameters.AddWithValue("?", If(strPrinterName, ""))
+            myDataAdapter.SelectCommand.Parameters.AddWithValue("?", If(strPrinterName, ""))
 
             blnEnteredOK = System.Threading.Monitor.TryEnter(objSynchDB2, TimeOutSyn)
 
             If (blnEnteredOK = True) Then
                 Try
-                    myCommand.Fill(ds)
+                    myDataAdapter.Fill(ds)
                 Catch ex As Exception
                     Throw
                 Finally
@@ -182,13 +182,13 @@ Partial Public Class SPSDB2Provider
 
             strSQL = "SELECT * FROM Printers"
             myTraceLog.AddVariable("strSQL", strSQL)
-            Dim myCommand As New OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
+            Dim myDataAdapter As New OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
 
             blnEnteredOK = System.Threading.Monitor.TryEnter(objSynchDB2, TimeOutSyn)
 
             If (blnEnteredOK = True) Then
                 Try
-                    myCommand.Fill(ds)
+                    myDataAdapter.Fill(ds)
                 Catch ex As Exception
                 Finally
                     System.Threading.Monitor.Exit(objSynchDB2)
@@ -217,7 +217,7 @@ Partial Public Class SPSDB2Provider
     End Function
 
     Public Overrides Function UpdatePrinter(ByVal strOldPrinter As String, ByVal strNewPrinter As String, ByVal blnPrint As Boolean, ByVal blnLimitation As Boolean, ByVal strCurSessionID As String) As Boolean
-        Dim OleDbCommand As OleDbCommand
+        Dim myOleDbCommand As OleDbCommand
         Dim strSQL As String = ""
         Dim myTraceLog As New TORDALOR.Web.Components.BU.TraceManagement.TraceOperator
         Dim i As Integer = 0
@@ -230,15 +230,15 @@ Partial Public Class SPSDB2Provider
             ' as its name, zero rows change and no error is raised.
             strSQL = "UPDATE Printers SET PrinterName=?, Printable=?, Limitation=? "
             strSQL = strSQL + "WHERE PrinterName=?"
-            OleDbCommand = New OleDbCommand(strSQL, GetConnection(strCurSessionID))
+            myOleDbCommand = New OleDbCommand(strSQL, GetConnection(strCurSessionID))
             ' OLE DB binds "?" placeholders by position, not by name, so these four calls must
             ' stay in SQL order: the new name first and the old name last, to match the WHERE
             ' clause.
-            OleDbCommand.Parameters.AddWithValue("?", If(strNewPrinter, ""))
+            myOleDbCommand.Parameters.AddWithValue("?", If(strNewPrinter, ""))
             ' Convert.ToInt32(True) is 1, so the flags are sent as the strings "1" or "0".
-            OleDbCommand.Parameters.AddWithValue("?", Convert.ToInt32(blnPrint).ToString())
-            OleDbCommand.Parameters.AddWithValue("?", Convert.ToInt32(blnLimitation).ToString())
-            OleDbCommand.Parameters.AddWithValue("?", If(strOldPrinter, ""))
+            myOleDbCommand.Parameters.AddWithValue("?", Convert.ToInt32(blnPrint).ToString())
+            myOleDbCommand.Parameters.AddWithValue("?", Convert.ToInt32(blnLimitation).ToString())
+            myOleDbCommand.Parameters.AddWithValue("?", If(strOldPrinter, ""))
 
             blnEnteredOK = System.Threading.Monitor.TryEnter(objSynchDB2, TimeOutSyn)
 
@@ -246,7 +246,7 @@ Partial Public Class SPSDB2Provider
                 Try
                     ' Unlike Fill, ExecuteNonQuery does not open the connection itself, so
                     ' GetConnection must return an open connection.
-                    OleDbCommand.ExecuteNonQuery()
+                    myOleDbCommand.ExecuteNonQuery()
                 Catch ex As Exception
                     Throw
                 Finally
@@ -269,7 +269,7 @@ Partial Public Class SPSDB2Provider
     End Function
 
     Public Overrides Function AddPrinter(ByVal strPrinterName As String, ByVal chrPrint As Char, ByVal chrLimitation As Char, ByVal strCurSessionID As String) As Boolean
-        Dim OleDbCommand As OleDbCommand
+        Dim myOleDbCommand As OleDbCommand
         Dim strSQL As String = ""
         Dim myTraceLog As New TORDALOR.Web.Components.BU.TraceManagement.TraceOperator
         Try
@@ -281,18 +281,18 @@ Partial Public Class SPSDB2Provider
             ' order, so this relies on the column order of Printers.
             strSQL = "INSERT INTO Printers Values(?,?,?)"
             myTraceLog.AddVariable("strSQL", strSQL)
-            OleDbCommand = New OleDbCommand(strSQL, GetConnection(strCurSessionID))
-            OleDbCommand.Parameters.AddWithValue("?", If(strPrinterName, ""))
+            myOleDbCommand = New OleDbCommand(strSQL, GetConnection(strCurSessionID))
+            myOleDbCommand.Parameters.AddWithValue("?", If(strPrinterName, ""))
             ' AddPrinter stores the flag characters as given, while UpdatePrinter converts
             ' Booleans to "1"/"0". Callers must pass matching characters for both to agree.
-            OleDbCommand.Parameters.AddWithValue("?", CStr(chrPrint))
-            OleDbCommand.Parameters.AddWithValue("?", CStr(chrLimitation))
+            myOleDbCommand.Parameters.AddWithValue("?", CStr(chrPrint))
+            myOleDbCommand.Parameters.AddWithValue("?", CStr(chrLimitation))
 
             blnEnteredOK = System.Threading.Monitor.TryEnter(objSynchDB2, TimeOutSyn)
 
             If (blnEnteredOK = True) Then
                 Try
-                    OleDbCommand.ExecuteNonQuery()
+                    myOleDbCommand.ExecuteNonQuery()
                 Catch ex As Exception
                     Throw
                 Finally
@@ -315,7 +315,7 @@ Partial Public Class SPSDB2Provider
     End Function
 
     Public Overrides Function DeletePrinter(ByVal strPrinterName As String, ByVal strCurSessionID As String) As Boolean
-        Dim OleDbCommand As OleDbCommand
+        Dim myOleDbCommand As OleDbCommand
         Dim strSQL As String = ""
         Dim myTraceLog As New TORDALOR.Web.Components.BU.TraceManagement.TraceOperator
         Try
@@ -326,14 +326,14 @@ Partial Public Class SPSDB2Provider
             ' Deleting a name that is not in the table affects zero rows and raises no error.
             strSQL = "DELETE FROM Printers WHERE PrinterName=?"
             myTraceLog.AddVariable("strSQL", strSQL)
-            OleDbCommand = New OleDbCommand(strSQL, GetConnection(strCurSessionID))
-            OleDbCommand.Parameters.AddWithValue("?", If(strPrinterName, ""))
+            myOleDbCommand = New OleDbCommand(strSQL, GetConnection(strCurSessionID))
+            myOleDbCommand.Parameters.AddWithValue("?", If(strPrinterName, ""))
 
             blnEnteredOK = System.Threading.Monitor.TryEnter(objSynchDB2, TimeOutSyn)
 
             If (blnEnteredOK = True) Then
                 Try
-                    OleDbCommand.ExecuteNonQuery()
+                    myOleDbCommand.ExecuteNonQuery()
                 Catch ex As Exception
                     Throw
                 Finally

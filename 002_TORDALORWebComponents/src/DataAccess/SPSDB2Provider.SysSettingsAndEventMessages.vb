@@ -250,13 +250,13 @@ Namespace DataAccess
             Dim strSQL As String = ""
 
             Dim objConvert As New FormatDateTime
-            Dim strDateTime1 As String
+            Dim strNowDateTime As String
 
             Try
                 ' The current time goes through ConvertStr first and then
                 ' ConvertToTimeStampFormat, matching the two-step form that strDateTime receives.
-                strDateTime1 = objConvert.ConvertStr(Now)
-                strDateTime1 = objConvert.ConvertToTimeStampFormat(strDateTime1)
+                strNowDateTime = objConvert.ConvertStr(Now)
+                strNowDateTime = objConvert.ConvertToTimeStampFormat(strNowDateTime)
                 strDateTime = objConvert.ConvertToTimeStampFormat(strDateTime)
 
                 objTrace.InException = False
@@ -279,7 +279,7 @@ Namespace DataAccess
                     ' converted the same way as strDateTime. Otherwise the column is left
                     ' unchanged.
                     If blnChange = True Then
-                        strSQL = strSQL & "LimitationResetLastDate='" & strDateTime1 & "', "
+                        strSQL = strSQL & "LimitationResetLastDate='" & strNowDateTime & "', "
                     End If
                     strSQL = strSQL & "LimitationResetDate1=" & intDate1 & ", "
                     strSQL = strSQL & "LimitationResetInterval=" & intInterval
@@ -318,7 +318,7 @@ Namespace DataAccess
 
         Public Overrides Function GetEventMessageByEventID(ByVal intEventID As Integer, ByVal strCurSessionID As String) As String
             Dim strSQL As String = ""
-            Dim dstSysSetting As New DataSet
+            Dim dstEventMessage As New DataSet
             Dim strMsg As String = ""
             Dim objTrace As New TraceOperator
             Try
@@ -339,7 +339,7 @@ Namespace DataAccess
                 blnEnteredOK = Monitor.TryEnter(objSynchDB2, TimeOutSyn)
                 If blnEnteredOK Then
                     Try
-                        DB2DataAdapter.Fill(dstSysSetting, "EventMessage")
+                        DB2DataAdapter.Fill(dstEventMessage, "EventMessage")
                     Catch ex As Exception
                         'Temporary foolproof
                     Finally
@@ -352,7 +352,7 @@ Namespace DataAccess
                 ' If the lock timed out or Fill failed, the EventMessage table is missing and this
                 ' throws. If no row matches, Rows(0) throws. Either way the outer Catch logs the
                 ' error and returns Nothing.
-                strMsg = dstSysSetting.Tables("EventMessage").Rows(0).Item("MessageWeb").ToString()
+                strMsg = dstEventMessage.Tables("EventMessage").Rows(0).Item("MessageWeb").ToString()
                 objTrace.AddVariable("strMessage", strMsg)
                 objTrace.AddEndDateTime(Now)
                 ' The end time is recorded twice before export. Both calls run on every successful
@@ -404,7 +404,7 @@ Namespace DataAccess
 
         Public Overrides Function GetEventIDContainSearchWord(ByVal strSearchWords As String, ByVal strCurSessionID As String) As Integer()
             Dim strSQL As String = ""
-            Dim dstSysSetting As New DataSet
+            Dim dstEventMessage As New DataSet
 
             Dim objTrace As New TraceOperator
             Try
@@ -423,7 +423,7 @@ Namespace DataAccess
                 blnEnteredOK = Monitor.TryEnter(objSynchDB2, TimeOutSyn)
                 If blnEnteredOK Then
                     Try
-                        DB2DataAdapter.Fill(dstSysSetting, "EventMessage")
+                        DB2DataAdapter.Fill(dstEventMessage, "EventMessage")
                     Catch ex As Exception
                         'Temporary foolproof
                     Finally
@@ -436,14 +436,14 @@ Namespace DataAccess
                 ' When no message matches, the result is Nothing, not an empty array. A lock
                 ' timeout leaves the table missing, so this line throws and the Catch also returns
                 ' Nothing.
-                If dstSysSetting.Tables("EventMessage").Rows.Count > 0 Then
+                If dstEventMessage.Tables("EventMessage").Rows.Count > 0 Then
                     Dim i As Integer
                     ' A Visual Basic array bound is the highest index, not the length, so the bound
                     ' is Rows.Count - 1: with 3 rows the array holds indices 0 to 2.
-                    Dim arrEventID(dstSysSetting.Tables("EventMessage").Rows.Count - 1) As Integer
+                    Dim arrEventID(dstEventMessage.Tables("EventMessage").Rows.Count - 1) As Integer
 
-                    For i = 0 To dstSysSetting.Tables("EventMessage").Rows.Count - 1
-                        arrEventID(i) = CType(dstSysSetting.Tables("EventMessage").Rows(i).Item("EventID"), Integer)
+                    For i = 0 To dstEventMessage.Tables("EventMessage").Rows.Count - 1
+                        arrEventID(i) = CType(dstEventMessage.Tables("EventMessage").Rows(i).Item("EventID"), Integer)
                     Next
                     objTrace.AddVariable("intEventID", arrEventID)
                     objTrace.AddEndDateTime(Now)

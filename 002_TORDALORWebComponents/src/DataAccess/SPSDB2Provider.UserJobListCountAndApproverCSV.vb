@@ -16,10 +16,10 @@ Namespace DataAccess
         Public Overrides Function GetJobInfoBySerialNo_New(ByVal strFromDate As String, ByVal strToDate As String, ByVal strSerialNo As String, ByVal intEventIDs() As Integer, ByVal chrSortBy As Char, ByVal chrSortAD As Char, ByVal strSearchWords As String, ByVal strCurSessionID As String, ByVal lngTop As Long) As DataSet
             Dim objTraceManager As New TraceOperator
             Dim strSQL As String = ""
-            Dim phyPages As DataSet = New DataSet
+            Dim dsJobInfo As DataSet = New DataSet
             Dim intIndex As Integer
             Dim intEventIDsContainSearchWord() As Integer
-            Dim intNotNull As Integer = 0
+            Dim intCounterOfEventIDSelected As Integer = 0
             Dim objFormatDateTime As New BU.Common.FormatDateTime
             Dim lstParams As New List(Of String)
             Try
@@ -59,22 +59,22 @@ Namespace DataAccess
                 ' all three unused, event type is not filtered.
                 For intIndex = 0 To 2
                     If intEventIDs(intIndex) > 0 Then
-                        intNotNull = intNotNull + 1
+                        intCounterOfEventIDSelected = intCounterOfEventIDSelected + 1
                     End If
                 Next
 
-                If intNotNull > 0 Then
+                If intCounterOfEventIDSelected > 0 Then
                     strSQL &= " AND ( "
                     For intIndex = 0 To 2
                         If intEventIDs(intIndex) > 0 Then
                             strSQL &= " JobInfo.EventID = " & intEventIDs(intIndex)
-                            ' intNotNull counts down as terms are written, so OR goes between
-                            ' terms and never after the last one. For intEventIDs = {0, 4, 9} the
-                            ' clause is " AND (  JobInfo.EventID = 4 OR  JobInfo.EventID = 9 )".
-                            If intNotNull > 1 Then
+                            ' intCounterOfEventIDSelected counts down as terms are written, so OR goes
+                            ' between terms and never after the last one. For intEventIDs = {0, 4, 9}
+                            ' the clause is " AND (  JobInfo.EventID = 4 OR  JobInfo.EventID = 9 )".
+                            If intCounterOfEventIDSelected > 1 Then
                                 strSQL &= " OR "
                             End If
-                            intNotNull = intNotNull - 1
+                            intCounterOfEventIDSelected = intCounterOfEventIDSelected - 1
                         End If
                     Next
                     strSQL &= " )"
@@ -195,7 +195,7 @@ Namespace DataAccess
                 blnEnteredOK = Monitor.TryEnter(objSynchDB2, TimeOutSyn)
                 If blnEnteredOK Then
                     Try
-                        objDataAdapter.Fill(phyPages)
+                        objDataAdapter.Fill(dsJobInfo)
                     Catch ex As Exception
                         ' A Fill error is logged here and not rethrown, so the caller gets the
                         ' DataSet as filled so far rather than Nothing.
@@ -209,7 +209,7 @@ Namespace DataAccess
                 cnn.Close()
                 objTraceManager.AddEndDateTime(Now())
                 objTraceManager.ExportMethodInfo()
-                Return phyPages
+                Return dsJobInfo
             Catch ex As Exception
                 objTraceManager.InException = True
                 strErrMsg = ex.ToString
@@ -228,10 +228,9 @@ Namespace DataAccess
         Public Overrides Function CountJobInfoBySerialNo(ByVal strFromDate As String, ByVal strToDate As String, ByVal strSerialNo As String, ByVal intEventIDs() As Integer, ByVal chrSortBy As Char, ByVal chrSortAD As Char, ByVal strSearchWords As String, ByVal strCurSessionID As String) As Long
             Dim objTraceManager As New TraceOperator
             Dim strSQL As String = ""
-            Dim phyPages As DataSet = New DataSet
             Dim intIndex As Integer
             Dim intEventIDsContainSearchWord() As Integer
-            Dim intNotNull As Integer = 0
+            Dim intCounterOfEventIDSelected As Integer = 0
             Dim lngCountJobInfo As Long = 0
             Dim objFormatDateTime As New BU.Common.FormatDateTime
             Dim lstParams As New List(Of String)
@@ -263,19 +262,19 @@ Namespace DataAccess
 
                 For intIndex = 0 To 2
                     If intEventIDs(intIndex) > 0 Then
-                        intNotNull = intNotNull + 1
+                        intCounterOfEventIDSelected = intCounterOfEventIDSelected + 1
                     End If
                 Next
 
-                If intNotNull > 0 Then
+                If intCounterOfEventIDSelected > 0 Then
                     strSQL &= " AND ( "
                     For intIndex = 0 To 2
                         If intEventIDs(intIndex) > 0 Then
                             strSQL &= " JobInfo.EventID = " & intEventIDs(intIndex)
-                            If intNotNull > 1 Then
+                            If intCounterOfEventIDSelected > 1 Then
                                 strSQL &= " OR "
                             End If
-                            intNotNull = intNotNull - 1
+                            intCounterOfEventIDSelected = intCounterOfEventIDSelected - 1
                         End If
                     Next
                     strSQL &= " )"
@@ -350,13 +349,13 @@ Namespace DataAccess
                     cmd.Parameters.AddWithValue("?", If(strParam, ""))
                 Next
                 cnn.Open()
-                Dim re As OleDbDataReader
+                Dim objReader As OleDbDataReader
                 Try
-                    re = cmd.ExecuteReader
+                    objReader = cmd.ExecuteReader
                     ' An empty result leaves the count at 0; a query or read error is logged and
                     ' also yields 0.
-                    If re.Read Then
-                        lngCountJobInfo = CLng(re("CountJobInfo"))
+                    If objReader.Read Then
+                        lngCountJobInfo = CLng(objReader("CountJobInfo"))
                     End If
                 Catch ex As Exception
                     EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, ex.Message.ToString, "GetJobInfoBySerialNo()", EventLogEntryType.Error, 5002)
@@ -387,10 +386,10 @@ Namespace DataAccess
         Public Overrides Function GetJobInfoByAppSerialNoForCSV(ByVal strFromDate As String, ByVal strToDate As String, ByVal strApproverSerialNo As String, ByVal intEventIDs() As Integer, ByVal chrSortBy As Char, ByVal chrSortAD As Char, ByVal strSearchWords As String, ByVal strCurSessionID As String) As DataSet
             Dim objTraceManager As New TraceOperator
             Dim strSQL As String = ""
-            Dim phyPages As DataSet
+            Dim dsJobInfo As DataSet
             Dim intIndex As Integer
             Dim intEventIDsContainSearchWord() As Integer
-            Dim intNotNull As Integer = 0
+            Dim intCounterOfEventIDSelected As Integer = 0
             Dim objFormatDateTime As New BU.Common.FormatDateTime
             Dim lstParams As New List(Of String)
             Try
@@ -436,19 +435,19 @@ Namespace DataAccess
 
                 For intIndex = 0 To 2
                     If intEventIDs(intIndex) > 0 Then
-                        intNotNull = intNotNull + 1
+                        intCounterOfEventIDSelected = intCounterOfEventIDSelected + 1
                     End If
                 Next
 
-                If intNotNull > 0 Then
+                If intCounterOfEventIDSelected > 0 Then
                     strSQL &= " AND ( "
                     For intIndex = 0 To 2
                         If intEventIDs(intIndex) > 0 Then
                             strSQL &= " JobInfo.EventID = " & intEventIDs(intIndex)
-                            If intNotNull > 1 Then
+                            If intCounterOfEventIDSelected > 1 Then
                                 strSQL &= " OR "
                             End If
-                            intNotNull = intNotNull - 1
+                            intCounterOfEventIDSelected = intCounterOfEventIDSelected - 1
                         End If
                     Next
                     strSQL &= " )"
@@ -539,7 +538,7 @@ Namespace DataAccess
 
                 objTraceManager.AddVariable("strSQL", strSQL)
 
-                phyPages = New DataSet
+                dsJobInfo = New DataSet
                 Dim objDataAdapter As New OleDb.OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
                 For Each strParam As String In lstParams
                     objDataAdapter.SelectCommand.Parameters.AddWithValue("?", If(strParam, ""))
@@ -551,7 +550,7 @@ Namespace DataAccess
                     Try
                         ' Errors during this Fill are rethrown to the Catch below, which logs them
                         ' and returns Nothing.
-                        objDataAdapter.Fill(phyPages)
+                        objDataAdapter.Fill(dsJobInfo)
                     Catch ex As Exception
                         Throw
                     Finally
@@ -561,7 +560,7 @@ Namespace DataAccess
 
                 objTraceManager.AddEndDateTime(Now())
                 objTraceManager.ExportMethodInfo()
-                Return phyPages
+                Return dsJobInfo
             Catch ex As Exception
                 objTraceManager.InException = True
                 strErrMsg = ex.ToString

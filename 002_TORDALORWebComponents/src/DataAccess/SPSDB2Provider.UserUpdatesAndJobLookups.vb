@@ -19,11 +19,11 @@ Namespace DataAccess
             Dim objTraceOperator As New TraceOperator
             Dim strSQL As String = ""
 
-            Dim strMyCurUser As String = ""
+            Dim strUnknownUserName As String = ""
 
             Try
                 ' Workaround for the display of coming down list.
-                strMyCurUser = My.Resources.Resources.UnknownUserName
+                strUnknownUserName = My.Resources.Resources.UnknownUserName
 
                 'DEBUG 
                 objTraceOperator.InException = False
@@ -107,7 +107,7 @@ Namespace DataAccess
 
                 Dim myDataSet As New DataSet
                 Dim myOleDbDataAdapter As New OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
-                myOleDbDataAdapter.SelectCommand.Parameters.AddWithValue("@UserName", If(strMyCurUser, ""))
+                myOleDbDataAdapter.SelectCommand.Parameters.AddWithValue("@UserName", If(strUnknownUserName, ""))
                 myOleDbDataAdapter.SelectCommand.Parameters.AddWithValue("@ApproverSerialNo", If(strApproverSerialNo, ""))
 
                 blnEnteredOK = System.Threading.Monitor.TryEnter(objSynchDB2, TimeOutSyn)

@@ -54,27 +54,27 @@ Partial Public Class SPSDB2Provider
         Get
             Dim intPort As Integer
             Dim strConnSQL As String = ""
-            Dim strLoc As String = ReadConfigFile.DBLKeyValue
+            Dim strLocation As String = ReadConfigFile.DBLKeyValue
             intPort = ReadConfigFile.DBPortKeyValue
             Dim strUID As String = ReadConfigFile.DBUIDKeyValue
-            Dim strP As String = ReadConfigFile.DBPKeyValue
+            Dim strPassword As String = ReadConfigFile.DBPKeyValue
             ' For example, a location of dbhost and port 50000 give
             ' "Location=dbhost:50000;Provider=IBMDADB2; ..." followed by the data source, user and
             ' password.
-            strConnSQL = "Location=" & strLoc & ":" & intPort
+            strConnSQL = "Location=" & strLocation & ":" & intPort
             strConnSQL = strConnSQL & ";Provider=IBMDADB2; Mode=ReadWrite; Persist Security Info=True; Data Source=" & ReadConfigFile.DBNKeyValue.ToString & "; "
-            strConnSQL = strConnSQL & "User ID=" & strUID & "; Password=" & strP
+            strConnSQL = strConnSQL & "User ID=" & strUID & "; Password=" & strPassword
             If TraceLog.intLevel = 3 Then
-                Dim obDBProvider As New TraceOperator
-                obDBProvider.InException = False
-                obDBProvider.AddMethodName("SPSDB2Provider - ConnString()")
-                obDBProvider.AddStartDateTime(Now)
+                Dim obTraceDBProvider As New TraceOperator
+                obTraceDBProvider.InException = False
+                obTraceDBProvider.AddMethodName("SPSDB2Provider - ConnString()")
+                obTraceDBProvider.AddStartDateTime(Now)
                 ' The mask only works while the text matches the "; Password=" layout built on the
                 ' previous lines. Changing that layout would let the password through here and in
                 ' the traces in CreateConnection and GetConnection.
-                obDBProvider.AddVariable("strConnSQL", Replace(strConnSQL, "; Password=" & strP, "; Password=*****"))
-                obDBProvider.AddEndDateTime(Now)
-                obDBProvider.ExportMethodInfo()
+                obTraceDBProvider.AddVariable("strConnSQL", Replace(strConnSQL, "; Password=" & strPassword, "; Password=*****"))
+                obTraceDBProvider.AddEndDateTime(Now)
+                obTraceDBProvider.ExportMethodInfo()
             End If
             Return strConnSQL
         End Get
@@ -92,14 +92,10 @@ Partial Public Class SPSDB2Provider
     End Sub
 
     Public Sub CreateConnection(ByVal strCurrentSessionID As String)
-        ' This local shadows the strErrMsg field, so failures here never reach GetErrMsg.
-        Dim strErrMsg As String = ""
         Dim obTraceDBProvider As New TraceOperator
         Dim intOLength As Integer
         Dim i As Integer
         Try
-            Dim oT(-1) As OleDb.OleDbConnection
-            Dim oS(-1) As String
             obTraceDBProvider.AddStartDateTime(Now)
             obTraceDBProvider.InException = False
             obTraceDBProvider.AddMethodName("SPSDB2Provider-CreateConnection()")
@@ -137,7 +133,6 @@ Partial Public Class SPSDB2Provider
     End Sub
 
     Public Function GetConnection(ByVal strCurrentSessionID As String) As System.Data.OleDb.OleDbConnection
-        Dim strErrMsg As String = ""
         Dim obTraceDBProvider As New TraceOperator
         Dim intOLength As Integer
         Dim i As Integer
@@ -236,32 +231,32 @@ Partial Public Class SPSDB2Provider
 
     Public Overrides Function GetGroupCodes(ByVal strCurSessionID As String) As DataSet
         Dim strSQL As String = ""
-        Dim strName As String = ""
+        Dim strUnknownUserName As String = ""
 
         Try
-            strName = My.Resources.UnknownUserName
+            strUnknownUserName = My.Resources.UnknownUserName
             ' OLE DB binds ? placeholders by position, and the parameter names are not used. Rows
             ' whose GroupCode equals the unknown user name resource are left out.
             strSQL = "SELECT DISTINCT GroupCode FROM Users WHERE GroupCode <> ? ORDER BY GroupCode ASC"
-            Dim objAzDS As New DataSet
+            Dim objUsersDS As New DataSet
             ' Unlike the other reads, this opens its own connection instead of a session slot,
             ' closes it afterwards, and does not take objSynchDB2.
             Dim objOleDBConn As New OleDb.OleDbConnection(ConnString)
             objOleDBConn.Open()
             Dim objOleDBDa As New OleDb.OleDbDataAdapter(strSQL, objOleDBConn)
-            objOleDBDa.SelectCommand.Parameters.AddWithValue("GroupCode", If(strName, ""))
+            objOleDBDa.SelectCommand.Parameters.AddWithValue("GroupCode", If(strUnknownUserName, ""))
 
             Try
                 ' A failed Fill is caught here, and the method still returns the DataSet, possibly
                 ' with no Users table. Only a failure to open the connection returns Nothing.
-                objOleDBDa.Fill(objAzDS, "Users")
+                objOleDBDa.Fill(objUsersDS, "Users")
             Catch Exp As Exception
             Finally
 
             End Try
             objOleDBConn.Close()
 
-            Return objAzDS
+            Return objUsersDS
         Catch exc As Exception
             strErrMsg = exc.ToString
             EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, CStr(1), "DB's IP address: " + ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". Password: *****" + ". SQL: " + strSQL, "GetGroupCodes()", EventLogEntryType.Error, 5002)
@@ -321,16 +316,16 @@ Partial Public Class SPSDB2Provider
 
             strSQL = "SELECT * FROM Users WHERE SerialNo = ?"
             objTraceUM.AddVariable("strSQL", strSQL)
-            Dim objAzDS As New DataSet
+            Dim objUsersDS As New DataSet
             ' If GetConnection returns Nothing, the adapter has no connection. Fill then throws,
             ' and the Catch below logs it and returns Nothing.
-            Dim objAzDA As New OleDb.OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
-            objAzDA.SelectCommand.Parameters.AddWithValue("SerialNo", If(strSerialNo, ""))
+            Dim objUsersDA As New OleDb.OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
+            objUsersDA.SelectCommand.Parameters.AddWithValue("SerialNo", If(strSerialNo, ""))
 
             blnEnteredOK = Monitor.TryEnter(objSynchDB2, TimeOutSyn)
             If blnEnteredOK Then
                 Try
-                    objAzDA.Fill(objAzDS, "Users")
+                    objUsersDA.Fill(objUsersDS, "Users")
                 Catch Exp As Exception
                     Throw
                 Finally
@@ -340,7 +335,7 @@ Partial Public Class SPSDB2Provider
             objTraceUM.AddEndDateTime(Now)
             objTraceUM.ExportMethodInfo()
 
-            Return objAzDS
+            Return objUsersDS
         Catch exp As Exception
             objTraceUM.InException = True
             objTraceUM.AddVariable("Error Message", exp.Message)
@@ -360,8 +355,8 @@ Partial Public Class SPSDB2Provider
             objTraceUM.InException = False
             objTraceUM.AddMethodName("SPSDB2Provider-GetUserInfoByUserName()")
             objTraceUM.AddVariable("strUserName", strUserName)
-            Dim objAzDS As New DataSet
-            Dim objAzDA As OleDb.OleDbDataAdapter
+            Dim objUsersDS As New DataSet
+            Dim objUsersDA As OleDb.OleDbDataAdapter
             Dim strParam As String
             strSQL = "SELECT * FROM Users WHERE "
             ' A true setting compares UserName exactly. Otherwise both sides are lowered, so an
@@ -374,13 +369,13 @@ Partial Public Class SPSDB2Provider
                 strParam = LCase(If(strUserName, ""))
             End If
             objTraceUM.AddVariable("strSQL", strSQL)
-            objAzDA = New OleDb.OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
-            objAzDA.SelectCommand.Parameters.AddWithValue("UserName", strParam)
+            objUsersDA = New OleDb.OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
+            objUsersDA.SelectCommand.Parameters.AddWithValue("UserName", strParam)
 
             blnEnteredOK = Monitor.TryEnter(objSynchDB2, TimeOutSyn)
             If blnEnteredOK Then
                 Try
-                    objAzDA.Fill(objAzDS, "Users")
+                    objUsersDA.Fill(objUsersDS, "Users")
                 Catch Exp As Exception
                     Throw
                 Finally
@@ -390,7 +385,7 @@ Partial Public Class SPSDB2Provider
             objTraceUM.AddEndDateTime(Now)
             objTraceUM.ExportMethodInfo()
 
-            Return objAzDS
+            Return objUsersDS
         Catch exp As Exception
             objTraceUM.InException = True
             objTraceUM.AddVariable("Error Message", exp.ToString)
@@ -405,9 +400,9 @@ Partial Public Class SPSDB2Provider
     Public Overrides Function AdminGetUserInfoSort(ByVal strGroupCode As String, ByVal chrSortBy As Char, ByVal chrSortAD1 As Char, ByVal chrSortAD2 As Char, ByVal chrSortAD3 As Char, ByVal strCurSessionID As String) As DataSet
         Dim objTraceUM As New TraceOperator
         Dim strSQL As String = ""
-        Dim strName As String = ""
+        Dim strUnknownUserName As String = ""
 
-        strName = My.Resources.UnknownUserName
+        strUnknownUserName = My.Resources.UnknownUserName
 
         Try
             objTraceUM.InException = False
@@ -426,7 +421,7 @@ Partial Public Class SPSDB2Provider
             strSQL = strSQL & " WHERE Approvers.SerialNo = Users.ApproverSerialNo AND Users.UserName <> ?"
             ' Entries in lstParams must stay in the same order as the ? marks in strSQL, because
             ' they are bound by position.
-            lstParams.Add(If(strName, ""))
+            lstParams.Add(If(strUnknownUserName, ""))
             ' A Nothing group code throws on Length, so the method returns Nothing. An empty one
             ' applies no group filter.
             If strGroupCode.Length > 0 Then
@@ -524,19 +519,19 @@ Partial Public Class SPSDB2Provider
                     End If
             End Select
             objTraceUM.AddVariable("strSQL", strSQL)
-            Dim objAzDS As New DataSet
-            Dim objAzDA As New OleDb.OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
+            Dim objUsersDS As New DataSet
+            Dim objUsersDA As New OleDb.OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
             For iParam As Integer = 0 To lstParams.Count - 1
                 ' The names p0, p1 and so on are only labels. Binding follows the order they are
                 ' added in.
-                objAzDA.SelectCommand.Parameters.AddWithValue("p" & iParam, lstParams(iParam))
+                objUsersDA.SelectCommand.Parameters.AddWithValue("p" & iParam, lstParams(iParam))
             Next
 
             blnEnteredOK = Monitor.TryEnter(objSynchDB2, TimeOutSyn)
             If blnEnteredOK Then
                 Try
                     ' A failed Fill is rethrown to the Catch below.
-                    objAzDA.Fill(objAzDS, "Users")
+                    objUsersDA.Fill(objUsersDS, "Users")
                 Catch Exp As Exception
                     Throw
                 Finally
@@ -545,7 +540,7 @@ Partial Public Class SPSDB2Provider
             End If
             objTraceUM.AddEndDateTime(Now)
             objTraceUM.ExportMethodInfo()
-            Return objAzDS
+            Return objUsersDS
         Catch exp As Exception
             objTraceUM.InException = True
             objTraceUM.AddVariable("Error Message", exp.ToString)
