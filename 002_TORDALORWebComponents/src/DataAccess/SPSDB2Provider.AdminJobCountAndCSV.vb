@@ -190,7 +190,7 @@ Namespace DataAccess
                         lngResult = objOleDbDataReader("CountJobInfo")
                     End If
                 Catch ex As Exception
-                    EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, ex.Message.ToString, "GetJobInfoByAdmin()", EventLogEntryType.Error, 5002)
+                    EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, ex.Message, "GetJobInfoByAdmin()", EventLogEntryType.Error, 5002)
                 Finally
                     If Not objOleDbDataReader Is Nothing Then objOleDbDataReader.Close()
                     objOleDbConnection.Close()

@@ -116,7 +116,7 @@ Namespace DataAccess
                     ' Numeric columns are cast to CHAR(11) so LIKE can compare them as text.
                     strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(11)) like ?"
                     If Not arrEventID Is Nothing AndAlso arrEventID.Length > 0 Then
-                        For x = 0 To arrEventID.Length - 1 Step 1
+                        For x = 0 To arrEventID.Length - 1
                             ' Event IDs found through the search words are written in as numbers,
                             ' not placeholders. They add no "?" and do not change the padding
                             ' below.
@@ -178,7 +178,7 @@ Namespace DataAccess
                 Catch ex As Exception
 
                     ' LogError
-                    EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, CStr(1), ex.Message.ToString, "GetJobInfoByAppSerialNo()", EventLogEntryType.Error, 5002)
+                    EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, "1", ex.Message, "GetJobInfoByAppSerialNo()", EventLogEntryType.Error, 5002)
 
                 Finally
                     If Not objDataReader Is Nothing Then objDataReader.Close()
@@ -198,7 +198,7 @@ Namespace DataAccess
                 objTraceOperator.ExportMethodInfo()
 
                 ' LogError
-                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, CStr(1), "DB's IP address: " + ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". SQL: " + strSQL, "GetJobInfoByAppSerialNo()", EventLogEntryType.Error, 5002)
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, "1", "DB's IP address: " + ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". SQL: " + strSQL, "GetJobInfoByAppSerialNo()", EventLogEntryType.Error, 5002)
 
                 ' On any failure the count is 0, with the details sent to the trace output and the
                 ' event log.
@@ -325,7 +325,7 @@ Namespace DataAccess
                     strSQL &= " AND ("
                     strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(11)) like ?"
                     If Not arrEventID Is Nothing AndAlso arrEventID.Length > 0 Then
-                        For x = 0 To arrEventID.Length - 1 Step 1
+                        For x = 0 To arrEventID.Length - 1
                             strSQL = strSQL & " OR JobInfo.EventID = " & arrEventID(x)
                         Next
                     End If
@@ -411,7 +411,7 @@ Namespace DataAccess
                         da.Fill(objData)
                     Catch ex As Exception
                         ' LogError
-                        EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, CStr(1), ex.Message.ToString, "GetJobInfoByAdmin()", EventLogEntryType.Error, 5002)
+                        EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, "1", ex.Message, "GetJobInfoByAdmin()", EventLogEntryType.Error, 5002)
                         Throw
 
                     Finally
@@ -433,7 +433,7 @@ Namespace DataAccess
                 objTraceOperator.ExportMethodInfo()
 
                 ' LogError
-                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, CStr(1), "DB's IP address: " + ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". SQL: " + strSQL, "GetJobInfoByAdmin()", EventLogEntryType.Error, 5002)
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, "1", "DB's IP address: " + ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". SQL: " + strSQL, "GetJobInfoByAdmin()", EventLogEntryType.Error, 5002)
 
                 ' Nothing is returned only for failures outside the Fill; a failed Fill still
                 ' returns a DataSet.
@@ -549,7 +549,7 @@ Namespace DataAccess
                     strSQL &= " AND ("
                     strSQL = strSQL & " CAST(JobInfo.JobID AS CHAR(11)) like ?"
                     If Not arrEventID Is Nothing AndAlso arrEventID.Length > 0 Then
-                        For x = 0 To arrEventID.Length - 1 Step 1
+                        For x = 0 To arrEventID.Length - 1
                             strSQL = strSQL & " OR JobInfo.EventID = " & arrEventID(x)
                         Next
                     End If
@@ -636,7 +636,7 @@ Namespace DataAccess
                         da.Fill(objData)
                     Catch ex As Exception
                         ' LogError
-                        EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, CStr(1), ex.Message.ToString, "GetJobInfoByAdmin_New()", EventLogEntryType.Error, 5002)
+                        EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, "1", ex.Message, "GetJobInfoByAdmin_New()", EventLogEntryType.Error, 5002)
                         Throw
                     Finally
                         System.Threading.Monitor.Exit(objSynchDB2)
@@ -656,7 +656,7 @@ Namespace DataAccess
                 objTraceOperator.ExportMethodInfo()
 
                 ' LogError
-                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, CStr(1), "DB's IP address: " + ReadConfigFile.DBLKeyValue _
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, "1", "DB's IP address: " + ReadConfigFile.DBLKeyValue _
                            + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". SQL: " + strSQL, "GetJobInfoByAdmin_New()", EventLogEntryType.Error, 5002)
 
                 Return Nothing

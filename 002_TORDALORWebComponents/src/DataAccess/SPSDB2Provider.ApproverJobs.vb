@@ -333,7 +333,7 @@ Namespace DataAccess
                 Try
                     myDataAdapter.Fill(myData)
                 Catch ex As Exception
-                    EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, ex.Message.ToString, "GetJobInfoByAppSerialNo()", EventLogEntryType.Error, 5002)
+                    EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, ex.Message, "GetJobInfoByAppSerialNo()", EventLogEntryType.Error, 5002)
                     Throw
                 Finally
                     Threading.Monitor.Exit(objSynchDB2)
@@ -513,7 +513,7 @@ Namespace DataAccess
                     Try
                         myDataAdapter.Fill(myData)
                     Catch ex As Exception
-                        EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, ex.Message.ToString, "GetJobInfoByAppSerialNo()", EventLogEntryType.Error, 5002)
+                        EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, ex.Message, "GetJobInfoByAppSerialNo()", EventLogEntryType.Error, 5002)
                         Throw
                     Finally
                         Threading.Monitor.Exit(objSynchDB2)

@@ -60,7 +60,7 @@ Partial Public Class SPSDB2Provider
 
             ' The password is written as asterisks, so the event log entry never contains it. The
             ' other connection details come from the config file.
-            WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ********" & ". SQL: " & strSQL, "GetPrinters()", System.Diagnostics.EventLogEntryType.Error, 5002)
+            WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ********" & ". SQL: " & strSQL, "GetPrinters()", System.Diagnostics.EventLogEntryType.Error, 5002)
         End Try
 
         ' Reached only through the Catch. Callers get Nothing after an exception but an empty
@@ -121,7 +121,7 @@ Partial Public Class SPSDB2Provider
             myTraceLog.AddEndDateTime(Now())
             myTraceLog.ExportMethodInfo()
 
-            WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ********" & ". SQL: " & strSQL, "GetPrintersWithOrder()", System.Diagnostics.EventLogEntryType.Error, 5002)
+            WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ********" & ". SQL: " & strSQL, "GetPrintersWithOrder()", System.Diagnostics.EventLogEntryType.Error, 5002)
         End Try
 
         Return Nothing
@@ -165,7 +165,7 @@ Partial Public Class SPSDB2Provider
             myTraceLog.AddEndDateTime(Now())
             myTraceLog.ExportMethodInfo()
 
-            WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ********" & ". SQL: " & strSQL, "GetPrinterSettings()", System.Diagnostics.EventLogEntryType.Error, 5002)
+            WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ********" & ". SQL: " & strSQL, "GetPrinterSettings()", System.Diagnostics.EventLogEntryType.Error, 5002)
         End Try
 
         Return Nothing
@@ -210,7 +210,7 @@ Partial Public Class SPSDB2Provider
             myTraceLog.AddEndDateTime(Now())
             myTraceLog.ExportMethodInfo()
 
-            WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ********" & ". SQL: " & strSQL, "CheckPrintersTableExist()", System.Diagnostics.EventLogEntryType.Error, 5002)
+            WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ********" & ". SQL: " & strSQL, "CheckPrintersTableExist()", System.Diagnostics.EventLogEntryType.Error, 5002)
         End Try
 
         Return False
@@ -263,7 +263,7 @@ Partial Public Class SPSDB2Provider
             myTraceLog.AddEndDateTime(Now())
             myTraceLog.ExportMethodInfo()
 
-            WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ********" & ". SQL: " & strSQL, "UpdatePrinter()", System.Diagnostics.EventLogEntryType.Error, 5002)
+            WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ********" & ". SQL: " & strSQL, "UpdatePrinter()", System.Diagnostics.EventLogEntryType.Error, 5002)
         End Try
         Return False
     End Function
@@ -309,7 +309,7 @@ Partial Public Class SPSDB2Provider
             myTraceLog.AddEndDateTime(Now())
             myTraceLog.ExportMethodInfo()
 
-            WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ********" & ". SQL: " & strSQL, "AddPrinter()", System.Diagnostics.EventLogEntryType.Error, 5002)
+            WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ********" & ". SQL: " & strSQL, "AddPrinter()", System.Diagnostics.EventLogEntryType.Error, 5002)
         End Try
         Return False
     End Function
@@ -350,7 +350,7 @@ Partial Public Class SPSDB2Provider
             myTraceLog.AddEndDateTime(Now())
             myTraceLog.ExportMethodInfo()
 
-            WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ********" & ". SQL: " & strSQL, "DeletePrinter()", System.Diagnostics.EventLogEntryType.Error, 5002)
+            WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ********" & ". SQL: " & strSQL, "DeletePrinter()", System.Diagnostics.EventLogEntryType.Error, 5002)
         End Try
         Return False
     End Function

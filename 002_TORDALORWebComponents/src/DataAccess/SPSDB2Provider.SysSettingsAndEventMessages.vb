@@ -73,7 +73,7 @@ Namespace DataAccess
                 ' The password is written only as a fixed mask. The event log gets the host, port,
                 ' user name and the SQL text built so far, which may be empty if the failure came
                 ' before it was set.
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "GetCurrentSetting()", EventLogEntryType.Error, 5002)
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "GetCurrentSetting()", EventLogEntryType.Error, 5002)
                 Return Nothing
             End Try
         End Function
@@ -130,7 +130,7 @@ Namespace DataAccess
                 objTrace.AddVariable("Error Message", ex.ToString)
                 objTrace.AddEndDateTime(Now)
                 objTrace.ExportMethodInfo()
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "UpdateSysSetting()", EventLogEntryType.Error, 5002)
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "UpdateSysSetting()", EventLogEntryType.Error, 5002)
                 Return False
             End Try
         End Function
@@ -185,7 +185,7 @@ Namespace DataAccess
                 objTrace.AddVariable("Error Message", ex.ToString)
                 objTrace.AddEndDateTime(Now)
                 objTrace.ExportMethodInfo()
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "SetResetDateTimeSysSetting()", EventLogEntryType.Error, 5002)
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "SetResetDateTimeSysSetting()", EventLogEntryType.Error, 5002)
                 Return False
             End Try
         End Function
@@ -235,7 +235,7 @@ Namespace DataAccess
                 objTrace.AddVariable("Error Message", ex.ToString)
                 objTrace.AddEndDateTime(Now)
                 objTrace.ExportMethodInfo()
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "UpdateLDAPSetting()", EventLogEntryType.Error, 5002)
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "UpdateLDAPSetting()", EventLogEntryType.Error, 5002)
                 Return False
             End Try
         End Function
@@ -311,7 +311,7 @@ Namespace DataAccess
                 objTrace.AddVariable("Error Message", ex.ToString)
                 objTrace.AddEndDateTime(Now)
                 objTrace.ExportMethodInfo()
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "UpdateLOPSetting()", EventLogEntryType.Error, 5002)
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "UpdateLOPSetting()", EventLogEntryType.Error, 5002)
                 Return False
             End Try
         End Function
@@ -365,7 +365,7 @@ Namespace DataAccess
                 objTrace.AddVariable("Error Message", ex.ToString)
                 objTrace.AddEndDateTime(Now)
                 objTrace.ExportMethodInfo()
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "GetEventMessageByEventID()", EventLogEntryType.Error, 5002)
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "GetEventMessageByEventID()", EventLogEntryType.Error, 5002)
                 Return Nothing
             End Try
         End Function
@@ -397,7 +397,7 @@ Namespace DataAccess
                 ' logs it and returns Nothing; after a lock timeout the DataSet lacks the table.
                 Return dsEvent
             Catch ex As Exception
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "GetEventMessages()", EventLogEntryType.Error, 5002)
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "GetEventMessages()", EventLogEntryType.Error, 5002)
                 Return Nothing
             End Try
         End Function
@@ -462,7 +462,7 @@ Namespace DataAccess
                 objTrace.InException = True
                 objTrace.AddEndDateTime(Now)
                 objTrace.ExportMethodInfo()
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "GetEventIDContainSearchWord()", EventLogEntryType.Error, 5002)
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " + ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". Password: ******" & ". SQL: " & strSQL, "GetEventIDContainSearchWord()", EventLogEntryType.Error, 5002)
                 Return Nothing
             End Try
         End Function

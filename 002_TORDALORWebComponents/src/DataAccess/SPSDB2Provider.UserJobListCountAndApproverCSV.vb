@@ -199,7 +199,7 @@ Namespace DataAccess
                     Catch ex As Exception
                         ' A Fill error is logged here and not rethrown, so the caller gets the
                         ' DataSet as filled so far rather than Nothing.
-                        EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, ex.Message.ToString, "GetJobInfoBySerialNo()", EventLogEntryType.Error, 5002)
+                        EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, ex.Message, "GetJobInfoBySerialNo()", EventLogEntryType.Error, 5002)
                     Finally
                         ' Exit sits in Finally inside the entered branch, so the lock is released
                         ' only by the thread that took it, even when Fill throws.
@@ -216,7 +216,7 @@ Namespace DataAccess
                 objTraceManager.AddVariable("Error Message", ex.ToString)
                 objTraceManager.AddEndDateTime(Now())
                 objTraceManager.ExportMethodInfo()
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". SQL: " & strSQL, "GetJobInfoBySerialNo()", EventLogEntryType.Error, 5002)
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". SQL: " & strSQL, "GetJobInfoBySerialNo()", EventLogEntryType.Error, 5002)
                 Return Nothing
             End Try
         End Function
@@ -358,7 +358,7 @@ Namespace DataAccess
                         lngCountJobInfo = CLng(objReader("CountJobInfo"))
                     End If
                 Catch ex As Exception
-                    EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, ex.Message.ToString, "GetJobInfoBySerialNo()", EventLogEntryType.Error, 5002)
+                    EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, ex.Message, "GetJobInfoBySerialNo()", EventLogEntryType.Error, 5002)
                 Finally
                     cnn.Close()
                 End Try
@@ -372,7 +372,7 @@ Namespace DataAccess
                 objTraceManager.AddVariable("Error Message", ex.ToString)
                 objTraceManager.AddEndDateTime(Now())
                 objTraceManager.ExportMethodInfo()
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". SQL: " & strSQL, "GetJobInfoBySerialNo()", EventLogEntryType.Error, 5002)
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". SQL: " & strSQL, "GetJobInfoBySerialNo()", EventLogEntryType.Error, 5002)
                 Return 0
             End Try
         End Function
@@ -567,7 +567,7 @@ Namespace DataAccess
                 objTraceManager.AddVariable("Error Message", ex.ToString)
                 objTraceManager.AddEndDateTime(Now())
                 objTraceManager.ExportMethodInfo()
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". SQL: " & strSQL, "GetJobInfoByApproverIDForCSV()", EventLogEntryType.Error, 5002)
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " & ReadConfigFile.DBLKeyValue & ". DB's port: " & ReadConfigFile.DBPortKeyValue & ". Username: " & ReadConfigFile.DBUIDKeyValue & ". SQL: " & strSQL, "GetJobInfoByApproverIDForCSV()", EventLogEntryType.Error, 5002)
                 Return Nothing
             End Try
         End Function

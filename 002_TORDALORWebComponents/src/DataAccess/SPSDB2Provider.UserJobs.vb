@@ -210,15 +210,8 @@ Namespace DataAccess
                 TraceOpr.AddEndDateTime(Now)
                 TraceOpr.ExportMethodInfo()
 
-                'Set Error Message
-                TraceOpr.InException = True
-                strErrMsg = ex.ToString
-
                 '+++ Write into Event Log
-                Dim strMessage As String = My.Resources.EventLogMessage5002
-                Dim strMessageCode As String = 1
-
-                EventLogOperator.WriteEntry(strMessage, strMessageCode, _
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, "1", _
                               "DB's IP address: " & ReadConfigFile.DBLKeyValue & _
                               ". DB's port: " & ReadConfigFile.DBPortKeyValue & _
                               ". Username: " & ReadConfigFile.DBUIDKeyValue & _
@@ -403,15 +396,8 @@ Namespace DataAccess
                 TraceOpr.AddEndDateTime(Now)
                 TraceOpr.ExportMethodInfo()
 
-                'Set Error Message
-                TraceOpr.InException = True
-                strErrMsg = ex.ToString
-
                 '+++ Write into Event Log
-                Dim strMessage As String = My.Resources.EventLogMessage5002
-                Dim strMessageCode As String = 1
-
-                EventLogOperator.WriteEntry(strMessage, strMessageCode, _
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, "1", _
                               "DB's IP address: " & ReadConfigFile.DBLKeyValue & _
                               ". DB's port: " & ReadConfigFile.DBPortKeyValue & _
                               ". Username: " & ReadConfigFile.DBUIDKeyValue & _
@@ -576,7 +562,7 @@ Namespace DataAccess
                         'Get Job Information by Event Type 
                         adpJobInfo.Fill(ds)
                     Catch excp As Exception
-                        EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, excp.Message.ToString, "GetJobInfoBySerialNo()", EventLogEntryType.Error, 5002)
+                        EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, excp.Message, "GetJobInfoBySerialNo()", EventLogEntryType.Error, 5002)
                         Throw
                     Finally
                         'Must always release the lock.
@@ -597,10 +583,7 @@ Namespace DataAccess
                 TraceOpr.ExportMethodInfo()
 
                 '+++ Write into Event Log
-                Dim strMessage As String = My.Resources.EventLogMessage5002
-                Dim strMessageCode As String = 1
-
-                EventLogOperator.WriteEntry(strMessage, strMessageCode, _
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, "1", _
                               "DB's IP address: " & ReadConfigFile.DBLKeyValue & _
                               ". DB's port: " & ReadConfigFile.DBPortKeyValue & _
                               ". Username: " & ReadConfigFile.DBUIDKeyValue & _

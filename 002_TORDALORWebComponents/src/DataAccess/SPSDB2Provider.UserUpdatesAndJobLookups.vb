@@ -23,7 +23,7 @@ Namespace DataAccess
 
             Try
                 ' Workaround for the display of coming down list.
-                strUnknownUserName = My.Resources.Resources.UnknownUserName
+                strUnknownUserName = My.Resources.UnknownUserName
 
                 'DEBUG 
                 objTraceOperator.InException = False
@@ -137,7 +137,7 @@ Namespace DataAccess
                 objTraceOperator.ExportMethodInfo()
                 'EndDEBUG 
 
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " &
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " &
                     ReadConfigFile.DBLKeyValue & ". DB's port: " &
                     ReadConfigFile.DBPortKeyValue & ". Username: " &
                     ReadConfigFile.DBUIDKeyValue & ". Password: ********. SQL: " & strSQL, "AppGetUserInfoSort()", EventLogEntryType.Error, 5002)
@@ -206,7 +206,7 @@ Namespace DataAccess
                 objTraceOperator.ExportMethodInfo()
                 'EndDEBUG 
 
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " &
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " &
                     ReadConfigFile.DBLKeyValue & ". DB's port: " &
                     ReadConfigFile.DBPortKeyValue & ". Username: " &
                     ReadConfigFile.DBUIDKeyValue & ". Password: ********. SQL: " & strSQL, "UpdateUserRoleApprover()", EventLogEntryType.Error, 5002)
@@ -273,7 +273,7 @@ Namespace DataAccess
                 objTraceOperator.ExportMethodInfo()
                 'EndDEBUG 
 
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " &
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " &
                     ReadConfigFile.DBLKeyValue & ". DB's port: " &
                     ReadConfigFile.DBPortKeyValue & ". Username: " &
                     ReadConfigFile.DBUIDKeyValue & ". Password: ********. SQL: " & strSQL, "UpdateUserPassword()", EventLogEntryType.Error, 5002)
@@ -328,7 +328,7 @@ Namespace DataAccess
                 objTraceOperator.ExportMethodInfo()
                 'EndDEBUG 
 
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " &
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " &
                     ReadConfigFile.DBLKeyValue & ". DB's port: " &
                     ReadConfigFile.DBPortKeyValue & ". Username: " &
                     ReadConfigFile.DBUIDKeyValue & ". Password: ********. SQL: " & strSQL, "ResetUsers()", EventLogEntryType.Error, 5002)
@@ -393,7 +393,7 @@ Namespace DataAccess
                 objTraceOperator.ExportMethodInfo()
                 'EndDEBUG 
 
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " &
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " &
                     ReadConfigFile.DBLKeyValue & ". DB's port: " &
                     ReadConfigFile.DBPortKeyValue & ". Username: " &
                     ReadConfigFile.DBUIDKeyValue & ". Password: ********. SQL: " & strSQL, "SetLimitationSettingsPerUser()", EventLogEntryType.Error, 5002)
@@ -453,7 +453,7 @@ Namespace DataAccess
                 objTraceOperator.ExportMethodInfo()
                 'EndDEBUG 
 
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " &
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " &
                     ReadConfigFile.DBLKeyValue & ". DB's port: " &
                     ReadConfigFile.DBPortKeyValue & ". Username: " &
                     ReadConfigFile.DBUIDKeyValue & ". Password: ********. SQL: " & strSQL, "GetJobInfoByJobID()", EventLogEntryType.Warning, 5002)
@@ -525,7 +525,7 @@ Namespace DataAccess
                 objTraceOperator.ExportMethodInfo()
                 'EndDEBUG 
 
-                EventLogOperator.WriteEntry(My.Resources.Resources.EventLogMessage5002, 1, "DB's IP address: " &
+                EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, 1, "DB's IP address: " &
                     ReadConfigFile.DBLKeyValue & ". DB's port: " &
                     ReadConfigFile.DBPortKeyValue & ". Username: " &
                     ReadConfigFile.DBUIDKeyValue & ". Password: ********. SQL: " & strSQL, "GetJobInfoByUserSerialNoAndStartTime()", EventLogEntryType.Error, 5002)

@@ -22,10 +22,9 @@ Partial Public Class SPSDB2Provider
     Public Shared objSynchDB2 As New Object
     Private blnEnteredOK As Boolean
     ''' <summary>
-    ''' With -1 (Timeout.Infinite), Monitor.TryEnter waits until the lock is free instead of giving
-    ''' up.
+    ''' With Timeout.Infinite, Monitor.TryEnter waits until the lock is free instead of giving up.
     ''' </summary>
-    Private TimeOutSyn As Integer = -1
+    Private TimeOutSyn As Integer = Timeout.Infinite
     Private intCommandTimeout As Integer = 300
 
     Public Shared MAX_CONNECTION As Integer = 1000
@@ -62,7 +61,7 @@ Partial Public Class SPSDB2Provider
             ' "Location=dbhost:50000;Provider=IBMDADB2; ..." followed by the data source, user and
             ' password.
             strConnSQL = "Location=" & strLocation & ":" & intPort
-            strConnSQL = strConnSQL & ";Provider=IBMDADB2; Mode=ReadWrite; Persist Security Info=True; Data Source=" & ReadConfigFile.DBNKeyValue.ToString & "; "
+            strConnSQL = strConnSQL & ";Provider=IBMDADB2; Mode=ReadWrite; Persist Security Info=True; Data Source=" & ReadConfigFile.DBNKeyValue & "; "
             strConnSQL = strConnSQL & "User ID=" & strUID & "; Password=" & strPassword
             If TraceLog.intLevel = 3 Then
                 Dim obTraceDBProvider As New TraceOperator
@@ -122,7 +121,7 @@ Partial Public Class SPSDB2Provider
         Catch exp As Exception
             obTraceDBProvider.InException = False
             obTraceDBProvider.AddVariable("Error Message", exp.Message)
-            EventLogOperator.WriteEntry(My.Resources.EventLogMessage5001, CStr(1), "DB's IP address: " & ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". Password: *****", "CreateConnection()", EventLogEntryType.Error, 5001)
+            EventLogOperator.WriteEntry(My.Resources.EventLogMessage5001, "1", "DB's IP address: " & ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". Password: *****", "CreateConnection()", EventLogEntryType.Error, 5001)
             If TraceLog.intLevel = 3 Then
                 obTraceDBProvider.InException = True
                 obTraceDBProvider.AddEndDateTime(Now)
@@ -186,7 +185,7 @@ Partial Public Class SPSDB2Provider
                 Next
             End SyncLock
         Catch exp As Exception
-            EventLogOperator.WriteEntry(My.Resources.EventLogMessage5001, CStr(1), "DB's IP address: " & ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". Password: *****", "GetConnection()", EventLogEntryType.Error, 5001)
+            EventLogOperator.WriteEntry(My.Resources.EventLogMessage5001, "1", "DB's IP address: " & ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". Password: *****", "GetConnection()", EventLogEntryType.Error, 5001)
             If TraceLog.intLevel = 3 Then
                 obTraceDBProvider.AddVariable("Error Message", exp.Message)
                 obTraceDBProvider.InException = True
@@ -259,7 +258,7 @@ Partial Public Class SPSDB2Provider
             Return objUsersDS
         Catch exc As Exception
             strErrMsg = exc.ToString
-            EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, CStr(1), "DB's IP address: " + ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". Password: *****" + ". SQL: " + strSQL, "GetGroupCodes()", EventLogEntryType.Error, 5002)
+            EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, "1", "DB's IP address: " + ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". Password: *****" + ". SQL: " + strSQL, "GetGroupCodes()", EventLogEntryType.Error, 5002)
             Return Nothing
         End Try
     End Function
@@ -341,7 +340,7 @@ Partial Public Class SPSDB2Provider
             objTraceUM.AddVariable("Error Message", exp.Message)
             objTraceUM.AddEndDateTime(Now)
             objTraceUM.ExportMethodInfo()
-            EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, CStr(1), "DB's IP address: " + ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". Password: *****" + ". SQL: " + strSQL, "GetUserInfoBySerialNo()", EventLogEntryType.Error, 5002)
+            EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, "1", "DB's IP address: " + ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". Password: *****" + ". SQL: " + strSQL, "GetUserInfoBySerialNo()", EventLogEntryType.Error, 5002)
             Return Nothing
         End Try
     End Function
@@ -392,7 +391,7 @@ Partial Public Class SPSDB2Provider
             objTraceUM.AddEndDateTime(Now)
             objTraceUM.ExportMethodInfo()
 
-            EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, CStr(1), "DB's IP address: " + ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". Password: *****" + ". SQL: " + strSQL, "GetUserInfoByUserName()", EventLogEntryType.Error, 5002)
+            EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, "1", "DB's IP address: " + ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". Password: *****" + ". SQL: " + strSQL, "GetUserInfoByUserName()", EventLogEntryType.Error, 5002)
             Return Nothing
         End Try
     End Function
@@ -547,7 +546,7 @@ Partial Public Class SPSDB2Provider
             objTraceUM.AddEndDateTime(Now)
             objTraceUM.ExportMethodInfo()
 
-            EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, CStr(1), "DB's IP address: " + ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". Password: *****" + ". SQL: " + strSQL, "AdminGetUserInfoSort()", EventLogEntryType.Error, 5002)
+            EventLogOperator.WriteEntry(My.Resources.EventLogMessage5002, "1", "DB's IP address: " + ReadConfigFile.DBLKeyValue + ". DB's port: " + CStr(ReadConfigFile.DBPortKeyValue) + ". Username: " + ReadConfigFile.DBUIDKeyValue + ". Password: *****" + ". SQL: " + strSQL, "AdminGetUserInfoSort()", EventLogEntryType.Error, 5002)
             Return Nothing
         End Try
     End Function

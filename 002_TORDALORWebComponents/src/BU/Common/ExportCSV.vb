@@ -63,38 +63,38 @@ Public Class ExportCSV
 
                 ' The header has 31 names, CSV1 to CSV31, ending with CRLF instead of a comma.
                 If exportcolumnheadings Then
-                    strHeader &= My.Resources.Resources.CSV1 & "," '-- 操作
+                    strHeader &= My.Resources.CSV1 & "," '-- 操作
 
-                    strHeader &= My.Resources.Resources.CSV2 & "," '-- 日付
-                    strHeader &= My.Resources.Resources.CSV3 & "," '-- 時刻
-                    strHeader &= My.Resources.Resources.CSV4 & "," '-- ログインユーザID
-                    strHeader &= My.Resources.Resources.CSV5 & "," '-- ユーザ名
-                    strHeader &= My.Resources.Resources.CSV6 & "," '-- 操作者ID
-                    strHeader &= My.Resources.Resources.CSV7 & "," '-- 操作者名
-                    strHeader &= My.Resources.Resources.CSV8 & "," '-- 組織名１
-                    strHeader &= My.Resources.Resources.CSV9 & "," '-- 組織名2
-                    strHeader &= My.Resources.Resources.CSV10 & "," '-- ジョブID
-                    strHeader &= My.Resources.Resources.CSV11 & "," '-- ジョブ名
-                    strHeader &= My.Resources.Resources.CSV12 & "," '-- 処理日時
-                    strHeader &= My.Resources.Resources.CSV13 & "," '-- 納期
-                    strHeader &= My.Resources.Resources.CSV14 & "," '-- 登録日時
-                    strHeader &= My.Resources.Resources.CSV15 & "," '-- 更新日時
-                    strHeader &= My.Resources.Resources.CSV16 & "," '-- カラーモード
-                    strHeader &= My.Resources.Resources.CSV17 & "," '-- 両面印刷
-                    strHeader &= My.Resources.Resources.CSV18 & "," '-- 面付方法
-                    strHeader &= My.Resources.Resources.CSV19 & "," '-- 面付名
-                    strHeader &= My.Resources.Resources.CSV20 & "," '-- 面付枚数
-                    strHeader &= My.Resources.Resources.CSV21 & "," '-- 商品ID
-                    strHeader &= My.Resources.Resources.CSV22 & "," '-- 商品名
-                    strHeader &= My.Resources.Resources.CSV23 & "," '-- 商品サイズ
-                    strHeader &= My.Resources.Resources.CSV24 & "," '-- 台紙ID
-                    strHeader &= My.Resources.Resources.CSV25 & "," '-- 台紙名
-                    strHeader &= My.Resources.Resources.CSV26 & "," '-- チラシサイズ
-                    strHeader &= My.Resources.Resources.CSV27 & "," '-- テンプレートID
-                    strHeader &= My.Resources.Resources.CSV28 & "," '-- テンプレート名
-                    strHeader &= My.Resources.Resources.CSV29 & "," '-- 登録ファイル名
-                    strHeader &= My.Resources.Resources.CSV30 & "," '-- 再配信
-                    strHeader &= My.Resources.Resources.CSV31 & vbCrLf '-- 一時保留
+                    strHeader &= My.Resources.CSV2 & "," '-- 日付
+                    strHeader &= My.Resources.CSV3 & "," '-- 時刻
+                    strHeader &= My.Resources.CSV4 & "," '-- ログインユーザID
+                    strHeader &= My.Resources.CSV5 & "," '-- ユーザ名
+                    strHeader &= My.Resources.CSV6 & "," '-- 操作者ID
+                    strHeader &= My.Resources.CSV7 & "," '-- 操作者名
+                    strHeader &= My.Resources.CSV8 & "," '-- 組織名１
+                    strHeader &= My.Resources.CSV9 & "," '-- 組織名2
+                    strHeader &= My.Resources.CSV10 & "," '-- ジョブID
+                    strHeader &= My.Resources.CSV11 & "," '-- ジョブ名
+                    strHeader &= My.Resources.CSV12 & "," '-- 処理日時
+                    strHeader &= My.Resources.CSV13 & "," '-- 納期
+                    strHeader &= My.Resources.CSV14 & "," '-- 登録日時
+                    strHeader &= My.Resources.CSV15 & "," '-- 更新日時
+                    strHeader &= My.Resources.CSV16 & "," '-- カラーモード
+                    strHeader &= My.Resources.CSV17 & "," '-- 両面印刷
+                    strHeader &= My.Resources.CSV18 & "," '-- 面付方法
+                    strHeader &= My.Resources.CSV19 & "," '-- 面付名
+                    strHeader &= My.Resources.CSV20 & "," '-- 面付枚数
+                    strHeader &= My.Resources.CSV21 & "," '-- 商品ID
+                    strHeader &= My.Resources.CSV22 & "," '-- 商品名
+                    strHeader &= My.Resources.CSV23 & "," '-- 商品サイズ
+                    strHeader &= My.Resources.CSV24 & "," '-- 台紙ID
+                    strHeader &= My.Resources.CSV25 & "," '-- 台紙名
+                    strHeader &= My.Resources.CSV26 & "," '-- チラシサイズ
+                    strHeader &= My.Resources.CSV27 & "," '-- テンプレートID
+                    strHeader &= My.Resources.CSV28 & "," '-- テンプレート名
+                    strHeader &= My.Resources.CSV29 & "," '-- 登録ファイル名
+                    strHeader &= My.Resources.CSV30 & "," '-- 再配信
+                    strHeader &= My.Resources.CSV31 & vbCrLf '-- 一時保留
                     myResponse.BinaryWrite(enc.GetBytes(strHeader))
                 End If
                 '-- Loop through all rows in the dataset

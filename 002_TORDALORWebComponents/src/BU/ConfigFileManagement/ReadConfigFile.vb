@@ -83,7 +83,7 @@ Public Class ReadConfigFile
             ' against them.
             ReadKeyNamesFromResource()  'Initial strings from resource
 
-            Dim strFileName As String = strServerPath & My.Resources.ConfigFileName.ToString
+            Dim strFileName As String = strServerPath & My.Resources.ConfigFileName
 
             If Not File.Exists(strFileName) Then
                 ' The missing-file path uses code 5 and the read-failure path uses code 2, both
@@ -286,8 +286,8 @@ Public Class ReadConfigFile
         ' they were, so those keys are not recognised.
         Try
             ' Assigning a resource string to a Char field keeps only its first character.
-            chrComment = My.Resources.BeginCommentLine.ToString
-            chrEqualSign = My.Resources.EqualSign.ToString
+            chrComment = My.Resources.BeginCommentLine
+            chrEqualSign = My.Resources.EqualSign
             UCKeyName = My.Resources.UserCaseKey
             DBNKeyName = My.Resources.DBNameKey
             DBLKeyName = My.Resources.DBLocationKey

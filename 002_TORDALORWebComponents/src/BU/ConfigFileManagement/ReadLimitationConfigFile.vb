@@ -36,7 +36,7 @@ Public Class ReadLimitationConfigFile
 
         Try
 
-            Dim strFileName As String = strServerPath & My.Resources.LimitationConfigFileName.ToString
+            Dim strFileName As String = strServerPath & My.Resources.LimitationConfigFileName
 
             If Not File.Exists(strFileName) Then
                 LOPKeyValue = False
@@ -91,7 +91,7 @@ Public Class ReadLimitationConfigFile
             ' Key names must be set before the Select Case below compares lines against them.
             ReadKeyNamesFromResource()  'Initial strings from resource
 
-            Dim strFileName As String = strServerPath & My.Resources.LimitationConfigFileName.ToString
+            Dim strFileName As String = strServerPath & My.Resources.LimitationConfigFileName
 
             Try
                 strArrayLines = File.ReadAllLines(strFileName)
@@ -180,8 +180,8 @@ Public Class ReadLimitationConfigFile
         Try
             ' These fields are separate from ReadConfigFile's, so each reader loads its own
             ' comment and separator characters.
-            chrComment = My.Resources.BeginCommentLine.ToString
-            chrEqualSign = My.Resources.EqualSign.ToString
+            chrComment = My.Resources.BeginCommentLine
+            chrEqualSign = My.Resources.EqualSign
             LOPKeyName = My.Resources.LOPKey
             LUPKeyName = My.Resources.LUPKey
 

@@ -20,7 +20,7 @@ Namespace BU.LDAPManagement
             Try
                 Dim networkCredential As NetworkCredential
                 ' The server is addressed as "host:port".
-                Dim ldapDirectoryIdentifier As New LdapDirectoryIdentifier(strHostname & ":" & CStr(intPort))
+                Dim ldapDirectoryIdentifier As New LdapDirectoryIdentifier(strHostname & ":" & intPort)
 
                 Select Case intType
                     'Auth.Type: Basic

@@ -21,9 +21,10 @@ Namespace BU.TraceManagement
         Public MLENVAR As Integer = 30
         Dim blnEnteredOK As Boolean
         ''' <summary>
-        ''' With -1, TryEnter waits until the lock is free rather than giving up after a timeout.
+        ''' With Timeout.Infinite, TryEnter waits until the lock is free rather than giving up after
+        ''' a timeout.
         ''' </summary>
-        Private TimeOutSync As Integer = -1
+        Private TimeOutSync As Integer = System.Threading.Timeout.Infinite
         Private objTraceInfo As New TraceInfo()
 
         Private blnInException As Boolean = False
