@@ -32,26 +32,20 @@ Namespace DataAccess
             Dim objOleDBDataReader As OleDbDataReader = Nothing
             Try
                 Dim strHead As String
-                Dim strDetail As String
-                Dim blnNewPageStatus As Boolean
                 Dim objEncoding As Encoding
                 Dim strOneLine As String
                 Dim intColumn As Integer
                 Dim objOleDBCommand As OleDbCommand
                 Dim fdt As FormatDateTime
                 Dim ds As DataSet
-                Dim strEventMessage As String
 
                 strHead = ""
-                strDetail = ""
                 strOneLine = ""
-                blnNewPageStatus = True
                 fdt = New FormatDateTime()
 
                 objOleDBCommand = New OleDbCommand(strSQL, GetConnection(strCurSessionID))
                 ' Event messages are loaded once per export and reused for each row's lookup.
                 ds = GetEventMessages(strCurSessionID)
-                strEventMessage = ""
                 ' CommandTimeout is in seconds and applies only to the export query.
                 objOleDBCommand.CommandTimeout = intCommandTimeout
                 objOleDBDataReader = objOleDBCommand.ExecuteReader()

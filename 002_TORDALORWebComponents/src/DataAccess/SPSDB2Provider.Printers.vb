@@ -220,7 +220,6 @@ Partial Public Class SPSDB2Provider
         Dim myOleDbCommand As OleDbCommand
         Dim strSQL As String = ""
         Dim myTraceLog As New TORDALOR.Web.Components.BU.TraceManagement.TraceOperator
-        Dim i As Integer = 0
         Try
             myTraceLog.InException = False
             myTraceLog.AddStartDateTime(Now())

@@ -89,8 +89,6 @@ Namespace DataAccess
                 objTrace.AddMethodName("SPSDB2Provider_UpdateCurrentSetting")
                 objTrace.AddVariable("intWebTimeout", intWebTimeout)
                 objTrace.AddVariable("strWebContact", strWebContact)
-                ' The end time is added here and again after the update. The second call follows
-                ' the database work.
                 objTrace.AddEndDateTime(Now)
 
                 ' There is no WHERE clause, so every row in SysSetting receives these values.
@@ -355,9 +353,6 @@ Namespace DataAccess
                 strMsg = dstEventMessage.Tables("EventMessage").Rows(0).Item("MessageWeb").ToString()
                 objTrace.AddVariable("strMessage", strMsg)
                 objTrace.AddEndDateTime(Now)
-                ' The end time is recorded twice before export. Both calls run on every successful
-                ' path.
-                objTrace.AddEndDateTime(Now)
                 objTrace.ExportMethodInfo()
                 Return strMsg
             Catch ex As Exception
@@ -446,7 +441,6 @@ Namespace DataAccess
                         arrEventID(i) = CType(dstEventMessage.Tables("EventMessage").Rows(i).Item("EventID"), Integer)
                     Next
                     objTrace.AddVariable("intEventID", arrEventID)
-                    objTrace.AddEndDateTime(Now)
                     objTrace.AddEndDateTime(Now)
                     objTrace.ExportMethodInfo()
                     Return arrEventID

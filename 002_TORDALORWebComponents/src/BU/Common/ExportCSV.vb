@@ -28,7 +28,6 @@ Public Class ExportCSV
                                 ByVal strCurSessionID As String) As Boolean
 
         Dim strHeader As String = ""
-        Dim strTrailer As String = ""
         Dim objFormatDateTime As FormatDateTime = New FormatDateTime
         Dim objTraceOperator As TraceOperator = New TraceOperator
         Dim drRow As DataRow

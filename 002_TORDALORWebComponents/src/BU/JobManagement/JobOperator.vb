@@ -36,8 +36,6 @@ Namespace BU.JobManagement
         Public Shared Function GetJobInfoByID(ByVal intJobID As Integer, ByVal strCurSessionID As String) As JobInfo
             Dim objJobInfo As New JobInfo
             Dim objSPSDB2Provider As New SPSDB2Provider
-            Dim strEventName As String = ""
-            Dim strEventDetail As String = ""
             Try
                 ' With no matching row, Rows(0) throws and control goes straight to the Catch.
                 Dim row As DataRow = objSPSDB2Provider.GetJobInfoByJobID(intJobID, strCurSessionID).Tables("JobInfo").Rows(0)
