@@ -19,7 +19,6 @@ Public Class frmFinish
         Me.Refresh()
     End Sub
     Private Sub btnFinish_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFinish.Click
-        ' Fields are set first; WriteInformation takes no arguments.
         ISecEvent.EventLogInfo.Code = "1"
         ISecEvent.EventLogInfo.FunctionName = "btnFinish_Click()"
         ISecEvent.EventLogInfo.ID = 6201

@@ -16,7 +16,7 @@ Namespace DataAccess
         Inherits TORDALORDataProvider
 
 
-#Region "V2"
+#Region "Jobs by approver serial number"
 
         '20091010
         Public Overrides Function GetJobInfoByAppSerialNoForCSV_New(ByVal exportcolumnheadings As Boolean, ByVal strFileName As String, ByVal strFromDate As String, ByVal strToDate As String, ByVal strApproverSerialNo As String, ByVal intEventIDs() As Integer, ByVal chrSortBy As Char, ByVal chrSortAD As Char, ByVal strSearchWords As String, ByVal strCurSessionID As String) As Boolean
@@ -97,7 +97,7 @@ Namespace DataAccess
 
                 If strSearchWords <> "" Then
                     '20080629
-                    'V2: Get all eventIDs that their messages contain this search words
+                    'Get all eventIDs that their messages contain this search words
                     intEventIDSearched = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     strSearchWords = Replace(strSearchWords, "'", "''")
                     strSQL &= " AND ("
@@ -257,7 +257,7 @@ Namespace DataAccess
 
                 If strSearchWords <> "" Then
                     '20080629
-                    'V2: Get all eventIDs that their messages contain this search words
+                    'Get all eventIDs that their messages contain this search words
                     intEventIDSearched = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     strSearchWords = Replace(strSearchWords, "'", "''")
                     strSQL &= " AND ("
@@ -430,7 +430,7 @@ Namespace DataAccess
 
                 If strSearchWords <> "" Then
                     '20080629
-                    'V2: Get all eventIDs that their messages contain this search words
+                    'Get all eventIDs that their messages contain this search words
                     intEventIDSearched = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     strSearchWords = Replace(strSearchWords, "'", "''")
                     strSQL &= " AND ("

@@ -342,9 +342,9 @@ Namespace DataAccess
                     ' one-character strings.
                     objOleDBCommand.Parameters.AddWithValue("?", If(objValue, ""))
                 Next
-                ' The shared lock serializes the write statements in this file across all
-                ' instances and threads. The statement runs only if the lock is obtained within
-                ' TimeOutSyn milliseconds; otherwise it is not executed.
+                ' The shared lock serializes database statements across all instances and
+                ' threads. The statement runs only if the lock is obtained within TimeOutSyn
+                ' milliseconds; otherwise it is not executed.
                 blnEnteredOK = Monitor.TryEnter(objSynchDB2, TimeOutSyn)
                 If blnEnteredOK Then
                     Try

@@ -8,7 +8,7 @@ Namespace DataAccess
     Partial Public Class SPSDB2Provider
         Inherits TORDALORDataProvider
 
-#Region "New Filter"
+#Region "Jobs by serial number: limited list and count"
         ''' <summary>
         ''' Lists up to lngTop jobs of one user, newest StartTime first by default. Returns Nothing
         ''' on an error outside Fill, and an empty DataSet when the shared lock is not obtained.

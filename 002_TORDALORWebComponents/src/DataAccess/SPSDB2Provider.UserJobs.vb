@@ -22,13 +22,7 @@ Namespace DataAccess
     Partial Public Class SPSDB2Provider
         Inherits TORDALORDataProvider
 
-#Region "Variables Declaration "
-        '----------------------------------------------------------
-        '       VARIABLES DECLARATION
-        '-=-------------------------------------------------------
-#End Region
-
-#Region "GetJobInfoByEventID"
+#Region "GetJobInfoBySerialNo"
         Public Overrides Function GetJobInfoBySerialNoForCSV(ByVal strFromDate As String, _
                         ByVal strToDate As String, ByVal strSerialNo As String, _
                         ByVal intEventIDs() As Integer, _

@@ -38,7 +38,7 @@ Partial Public Class SPSDB2Provider
     Private strErrMsg As String = ""
 
     ''' <summary>
-    ''' In the shown code, only GetGroupCodes writes this value. It holds the full exception text.
+    ''' Holds the full exception text of the last failure a provider method recorded.
     ''' </summary>
     Public Property GetErrMsg() As String
         Get

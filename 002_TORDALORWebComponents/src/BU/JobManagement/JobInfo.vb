@@ -2,15 +2,12 @@ Imports System
 Namespace BU.JobManagement
 
 ''' <summary>
-''' Summary of JobInfo.
+''' Holds the fields of one print job with no logic. Every setter stores its value as given, and
+''' every getter returns it unchanged. Unlike the configuration readers, nothing here is Shared,
+''' so each instance has its own state.
 ''' </summary>
 Public Class JobInfo
 
-    ''' <summary>
-    ''' Holds the fields of one print job with no logic. Every setter stores its value as given, and
-    ''' every getter returns it unchanged. Unlike the configuration readers, nothing here is Shared,
-    ''' so each instance has its own state.
-    ''' </summary>
     Private intJobID As Integer = 0
     Private intLCJobID As Integer = 0
     Private intPbPJobID As Integer = 0

@@ -45,7 +45,7 @@ Namespace BU.LDAPManagement
                         ' SSL is switched on for types 1, 2 and 3.
                         ldapConnection = New LdapConnection(ldapDirectoryIdentifier, networkCredential)
                         ldapConnection.SessionOptions.SecureSocketLayer = True
-                        'Auth.Type: NTlmAuth
+                        'Auth.Type: Ntlm
                     Case 3
                         If flag = 0 Then
                             networkCredential = New NetworkCredential(strUserName, strPassword, strBaseDN)
