@@ -88,7 +88,7 @@ Public Class frmWelcome
                 Exit Sub
             End If
 
-            '--- Add code to check UserName, Password, Port
+            '--- Read UserName, Port and Password
             objUserReg = New Common.UserRegistryKey(SubMain.mstrInstallKey, SubMain.STR_REGISTRY_USERNAME)
             SubMain.strUserName = objFix.GetRegValue(objUserReg)
             objUserReg = New Common.UserRegistryKey(SubMain.mstrInstallKey, SubMain.STR_REGISTRY_PORT)

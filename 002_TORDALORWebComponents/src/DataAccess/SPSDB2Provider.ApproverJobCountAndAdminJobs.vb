@@ -106,7 +106,7 @@ Namespace DataAccess
                 'generate including search words
                 If Not strSearchWords = "" Then
 
-                    ' get all Event_ID which below to
+                    ' get all Event_IDs whose messages contain the search words
                     arrEventID = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     ' The search words are wrapped in % for a substring match. A % or _ inside the
                     ' words also acts as a wildcard.
@@ -318,7 +318,7 @@ Namespace DataAccess
                 'generate including search words
                 If Not strSearchWords = "" Then
 
-                    ' get all Event_ID which below to
+                    ' get all Event_IDs whose messages contain the search words
                     arrEventID = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     Dim strSearchPattern As String = "%" & strSearchWords & "%"
 
@@ -542,7 +542,7 @@ Namespace DataAccess
                 'generate including search words
                 If Not strSearchWords = "" Then
 
-                    ' get all Event_ID which below to
+                    ' get all Event_IDs whose messages contain the search words
                     arrEventID = GetEventIDContainSearchWord(strSearchWords, strCurSessionID)
                     Dim strSearchPattern As String = "%" & strSearchWords & "%"
 

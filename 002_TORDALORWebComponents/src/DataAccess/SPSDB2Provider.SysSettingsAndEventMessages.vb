@@ -37,7 +37,7 @@ Namespace DataAccess
                 ' is traced for that case.
                 If Not (Conn Is Nothing) Then
                     DB2DataAdapter = New OleDbDataAdapter(strSQL, Conn)
-                    ' Open connection
+                    ' Take the shared lock
                     blnEnteredOK = Monitor.TryEnter(objSynchDB2, TimeOutSyn)
                     ' When the lock is not obtained, the query is skipped with no error. The
                     ' DataSet then has no SysSetting table.
@@ -333,7 +333,7 @@ Namespace DataAccess
                 ' GetConnection is called inline here, so a Nothing connection reaches the
                 ' adapter. Any resulting error surfaces in Fill or in the outer Catch.
                 DB2DataAdapter = New OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
-                ' Open connection
+                ' Take the shared lock
                 blnEnteredOK = Monitor.TryEnter(objSynchDB2, TimeOutSyn)
                 If blnEnteredOK Then
                     Try
@@ -374,7 +374,7 @@ Namespace DataAccess
                 strSQL = "SELECT EventID, MessageWeb FROM EventMessage"
 
                 DB2DataAdapter = New OleDbDataAdapter(strSQL, GetConnection(strCurrentSessionID))
-                ' Open connection
+                ' Take the shared lock
                 blnEnteredOK = Monitor.TryEnter(objSynchDB2, TimeOutSyn)
                 If blnEnteredOK Then
                     Try
@@ -414,7 +414,7 @@ Namespace DataAccess
                 ' Set up a DataAdapter object
                 Dim DB2DataAdapter As OleDbDataAdapter
                 DB2DataAdapter = New OleDbDataAdapter(strSQL, GetConnection(strCurSessionID))
-                ' Open connection
+                ' Take the shared lock
                 blnEnteredOK = Monitor.TryEnter(objSynchDB2, TimeOutSyn)
                 If blnEnteredOK Then
                     Try
